@@ -13,7 +13,7 @@ Partial Public Class Form5
     ''' Sets the agent cache size in MB through CacheConfig, then restarts CcmExec. Both need the
     ''' user to confirm first.
     ''' </summary>
-    Private Sub ChangeCacheSizeButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ChangeCacheSizeButton_Click(sender As System.Object, e As System.EventArgs) Handles ChangeCacheSizeButton.Click
         ' Nothing runs until MachineName is set, but every remote path is built from txtpcname.
         If GlobalVariables.MachineName <> "" Then
             Dim newsize As String = Nothing
@@ -127,7 +127,7 @@ Partial Public Class Form5
     ''' Sets the agent cache folder through CacheConfig, then restarts CcmExec. Both need the user
     ''' to confirm first.
     ''' </summary>
-    Private Sub ChangeCacheDirectory_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ChangeCacheDirectory_Click(sender As System.Object, e As System.EventArgs) Handles ChangeCacheDirectory.Click
         If GlobalVariables.MachineName <> "" Then
             Dim newlocation As String = Nothing
             Dim manager As New ConnectionOptions
@@ -239,7 +239,7 @@ Partial Public Class Form5
             PCNAME.Focus()
         End If
     End Sub
-    Private Sub OpenAPPVlog_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub OpenAPPVlog_Click(sender As System.Object, e As System.EventArgs) Handles OpenAPPVlog.Click
         If GlobalVariables.MachineName <> "" Then
             Try
                 ' This runs before the log path is built and opened.

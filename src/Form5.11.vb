@@ -135,7 +135,7 @@ Partial Public Class Form5
     ''' Opens Computer Management against the remote PC using the stored domain credentials rather
     ''' than the logged-on user's.
     ''' </summary>
-    Private Sub CompMgmt_Click(sender As Object, e As EventArgs)
+    Private Sub CompMgmt_Click(sender As Object, e As EventArgs) Handles CompMgmt.Click
 
         ' Nothing happens when MachineName is empty.
         If Not MachineName = "" Then

@@ -19,7 +19,7 @@ Partial Public Class Form5
     Friend WithEvents Runningstate As Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents userdomainComboBox As Windows.Forms.ComboBox
 
-    Private Sub GetPrinters_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub GetPrinters_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GetPrinters.Click
         If Not userdomainComboBox.Text = "" Then
             If Not GlobalVariables.MachineName = "" Then
                 MetroProgressBar.Show()
@@ -307,7 +307,7 @@ Partial Public Class Form5
                         strRunningstate = queryObject("Runningstate")
                         If strAdvertID = "" Then
                             If IsArray(queryObject("OptionalAdvertisements")) Then
-                                Dim strOptionalAdvertisements As String = queryObject("OptionalAdvertisements")(0)
+                                strAdvertID = queryObject("OptionalAdvertisements")(0)
                             End If
                         End If
                         DataGridViewSCCMRunning.Rows.Add(strAdvertID, strContentID, strProgramID, strState, strRunningstate)

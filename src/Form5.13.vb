@@ -563,7 +563,7 @@ Partial Public Class Form5
     ''' Stores one support reference under HKCU\Software\RDT\HELPDESK\&lt;number&gt;, with the
     ''' values EMAdetails and PCnumber. PopulateComboboxList reads the same layout back.
     ''' </summary>
-    Private Sub SaveEMAnumber_Click(sender As Object, e As EventArgs)
+    Private Sub SaveEMAnumber_Click(sender As Object, e As EventArgs) Handles SaveEMAnumber.Click
         Dim rkApp As Microsoft.Win32.RegistryKey
         '' CREATE SOFTWARE REGISTRY ENTRIES
         Try

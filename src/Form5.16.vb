@@ -354,7 +354,7 @@ Partial Public Class Form5
         AdvertNameUser.Text = selectedRowIndex
     End Sub
 
-    Private Sub ForceReboot_Click(sender As Object, e As EventArgs)
+    Private Sub ForceReboot_Click(sender As Object, e As EventArgs) Handles ForceReboot.Click
         If GlobalVariables.MachineName <> "" Then
             Dim myButton As MsgBoxResult
             myButton = MsgBox("Are you sure you want to ""Force - Restart"" the remote PC : " & GlobalVariables.txtpcname & " ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm")

@@ -132,7 +132,7 @@ Partial Public Class Form5
     End Function
 
     'NSLOOKUP
-    Private Sub NSlookup_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub NSlookup_Click(sender As System.Object, e As System.EventArgs) Handles NSlookup.Click
         Dim WshShell
         Dim Run_a_batch As String
         WshShell = CreateObject("Wscript.Shell")
@@ -214,7 +214,7 @@ Partial Public Class Form5
     End Sub
 
     'RUN PAEXEC
-    Private Sub PaExec_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub PaExec_Click(sender As System.Object, e As System.EventArgs) Handles PaExec.Click
         If GlobalVariables.MachineName = "" Then
         Else
             Try
@@ -230,7 +230,7 @@ Partial Public Class Form5
     End Sub
 
     'RUN posershell
-    Private Sub PowershellCMD_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub PowershellCMD_Click(sender As System.Object, e As System.EventArgs) Handles PowershellCMD.Click
         If GlobalVariables.MachineName = "" Then
         Else
 
@@ -328,7 +328,7 @@ Partial Public Class Form5
 
 
     'Detect APPV version
-    Private Sub DetectAPPV_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub DetectAPPV_Click(sender As System.Object, e As System.EventArgs) Handles DetectAPPV.Click
         If GlobalVariables.MachineName = "" Then
         Else
 
@@ -353,7 +353,7 @@ Partial Public Class Form5
         End If
     End Sub
 
-    Private Sub NLTEST_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub NLTEST_Click(sender As System.Object, e As System.EventArgs) Handles NLTEST.Click
         If GlobalVariables.MachineName = "" Then
         Else
             Dim WshShell
@@ -371,7 +371,7 @@ Partial Public Class Form5
     End Sub
 
     'ANTIVIRUS CHECK BUTTON
-    Private Sub CheckAntivirus_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckAntivirus_Click(sender As System.Object, e As System.EventArgs) Handles CheckAntivirus.Click
         If GlobalVariables.MachineName = "" Then
         Else
             Antivirus(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)

@@ -15,7 +15,7 @@ Partial Public Class Form5
     Friend WithEvents TorvevelSDBOX As System.Windows.Forms.TextBox
     Friend WithEvents SCCMProvisioningMode As MetroFramework.Controls.MetroLabel
 
-    Private Sub GetUptime_Click(sender As Object, e As EventArgs)
+    Private Sub GetUptime_Click(sender As Object, e As EventArgs) Handles GetUptime.Click
 
         If MachineName = "" Then
             Exit Sub
@@ -77,7 +77,7 @@ Partial Public Class Form5
         PCNAME.Focus()
     End Sub
 
-    Private Sub SCCMMODE_Click(sender As Object, e As EventArgs)
+    Private Sub SCCMMODE_Click(sender As Object, e As EventArgs) Handles SCCMMODE.Click
 
         If MachineName = "" Then
             Exit Sub
@@ -169,7 +169,7 @@ Partial Public Class Form5
 
     End Sub
 
-    Private Sub RetrieveEMAnumber_Click(sender As Object, e As EventArgs)
+    Private Sub RetrieveEMAnumber_Click(sender As Object, e As EventArgs) Handles RetrieveEMAnumber.Click
 
         Try
             ' The key name is the ticket number as typed. A missing key makes myKey Nothing, the

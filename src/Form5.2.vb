@@ -107,7 +107,7 @@ Partial Public Class Form5
         MetroProgressBar.Hide()
         PCNAME.Focus()
     End Sub
-    Private Sub BrowseAppslogs_Click(sender As Object, e As EventArgs)
+    Private Sub BrowseAppslogs_Click(sender As Object, e As EventArgs) Handles BrowseAppslogs.Click
         If Not GlobalVariables.MachineName = "" Then
             Dim strNetPath As String = GlobalVariables.domain + "\" + GlobalVariables.username
             Dim strPassword As String = GlobalVariables.password
@@ -183,9 +183,9 @@ Partial Public Class Form5
         TextBox1.Text = "MSIEXEC.EXE /x " & MSI & " REBOOT=REALLYSUPPRESS /qn /l*v c:\windows\installer\" & MSI & "_Remove.log"
     End Sub
 
-    Private Sub greenlnkSD_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GreenlnkSD.SelectedIndexChanged
-        Dim lnksd As String = GreenlnkSD.SelectedItem.ToString
-        GreenlnkSDBOX.Text = (lnksd)
+    Private Sub greenlnkSD_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TorvevelSD.SelectedIndexChanged
+        Dim lnksd As String = TorvevelSD.SelectedItem.ToString
+        TorvevelSDBOX.Text = (lnksd)
     End Sub
 
 End Class

@@ -13,7 +13,7 @@ Partial Public Class Form5
     Private Sub RunPAEXEC(ByVal txtusername As String, ByVal txtpassword As String, ByVal txtdomain As String, ByVal txtpcname As String)
         Dim QRYPaexec As String
         Dim StrPaExecCode As String
-        Dim Selectedgreenlink As String = GreenlnkSDBOX.Text
+        Dim Selectedgreenlink As String = TorvevelSDBOX.Text
         If GlobalVariables.MachineName = "" Then Exit Sub
         Dim user As String = GlobalVariables.domain & "\" & GlobalVariables.username
         Dim pass As String = GlobalVariables.password
@@ -53,7 +53,7 @@ Partial Public Class Form5
         Try
             ' This runs only after every Run call above has returned, so the package folder and
             ' batch files are not removed while the remote run is still using them.
-            Directory.Delete("\\" & txtpcname & "\c$\Program Files\RDT\RDT\" & GreenlnkSDBOX.Text, True)
+            Directory.Delete("\\" & txtpcname & "\c$\Program Files\RDT\RDT\" & TorvevelSDBOX.Text, True)
             File.Delete("\\" & txtpcname & "\c$\Program Files\RDT\" & "CopyLocalPAEXEC" & ".bat")
             File.Delete("\\" & txtpcname & "\c$\Program Files\RDT\" & "PAEXEC" & ".bat")
         Catch ex As Exception
@@ -66,7 +66,7 @@ Partial Public Class Form5
         PCNAME.Focus()
     End Sub
 
-    Private Sub TaskSched_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TaskSched_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TaskSched.Click
         If GlobalVariables.MachineName = "" Then Exit Sub
         Dim user As String = GlobalVariables.domain & "\" & GlobalVariables.username
         Dim pass As String = GlobalVariables.password

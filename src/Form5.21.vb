@@ -7,7 +7,7 @@ Partial Public Class Form5
 
     Friend WithEvents Drive As System.Windows.Forms.DataGridViewTextBoxColumn
 
-    Private Sub DefragC_Click(sender As Object, e As EventArgs)
+    Private Sub DefragC_Click(sender As Object, e As EventArgs) Handles DefragC.Click
         ' The check is on MachineName, while the WMI path is built from txtpcname.
         If GlobalVariables.MachineName <> "" Then
 
@@ -169,7 +169,7 @@ Partial Public Class Form5
     End Sub
 
 
-    Private Sub GetSCCMinfo_Click(sender As Object, e As EventArgs)
+    Private Sub GetSCCMinfo_Click(sender As Object, e As EventArgs) Handles GetSCCMinfo.Click
         If GlobalVariables.MachineName <> "" Then
             ' Native registry view; subkey1 is the 32-bit redirected view, read only as a
             ' fallback.

@@ -12,7 +12,7 @@ Partial Public Class Form5
     Friend WithEvents Anycommand As System.Windows.Forms.TextBox
     Friend WithEvents DataGridView6 As System.Windows.Forms.DataGridView
 
-    Private Sub ExportSCCMhistory_Click(sender As Object, e As EventArgs)
+    Private Sub ExportSCCMhistory_Click(sender As Object, e As EventArgs) Handles ExportSCCMhistory.Click
         Try
 
             ' Every export writes to this same path, so each export overwrites the previous file.
@@ -185,7 +185,7 @@ Partial Public Class Form5
 
     End Sub
 
-    Private Sub Exporttaskmanager_Click(sender As Object, e As EventArgs)
+    Private Sub Exporttaskmanager_Click(sender As Object, e As EventArgs) Handles Exporttaskmanager.Click
         Dim sbTaskManager As New Text.StringBuilder
         Dim line As String = String.Empty
 
@@ -227,7 +227,7 @@ Partial Public Class Form5
         End Try
     End Sub
 
-    Private Sub ExportUserDetails_Click(sender As Object, e As EventArgs)
+    Private Sub ExportUserDetails_Click(sender As Object, e As EventArgs) Handles ExportUserDetails.Click
         Try
 
             Using sw As New System.IO.StreamWriter("c:\windows\temp\export.csv")
@@ -321,7 +321,7 @@ Partial Public Class Form5
 
     End Sub
 
-    Private Sub RDTReadWriteRegistry_Click(sender As Object, e As EventArgs)
+    Private Sub RDTReadWriteRegistry_Click(sender As Object, e As EventArgs) Handles RDTReadWriteRegistry.Click
         ' With no machine chosen nothing happens and the editor is not shown.
         If GlobalVariables.MachineName <> "" Then
             If InStr(userdomainComboBox.Text, "\") <> 0 Then
@@ -389,7 +389,7 @@ Partial Public Class Form5
         Return 0
     End Function
 
-    Private Sub BackgroundWorkerSpinner_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BackgroundWorkerSpinner_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerSpinner.DoWork
         Dim myBackgroundWorkerSpinner As New System.ComponentModel.BackgroundWorker
         BackgroundProcessSpinner(myBackgroundWorkerSpinner)
     End Sub

@@ -21,7 +21,7 @@ Partial Public Class Form5
     ''' earlier results, resolves the name to IPv4, checks port 445, connects to WMI, then reads the
     ''' host name, logged-on users and pending-reboot state.
     ''' </summary>
-    Private Sub COmmand1_Click(sender As Object, e As EventArgs) Handles Me.Enter
+    Private Sub COmmand1_Click(sender As Object, e As EventArgs) Handles Me.Activated
 
         If PCNAME.Text = "" Then
 
@@ -546,7 +546,7 @@ Partial Public Class Form5
     ''' Opens the remote event log using the tool's stored credentials instead of the current
     ''' Windows logon.
     ''' </summary>
-    Private Sub Eventlog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Eventlog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Eventlog.Click
         If GlobalVariables.MachineName <> "" Then
             Dim tempusername3 As String
             Dim temppassword3 As String
@@ -593,7 +593,7 @@ Partial Public Class Form5
     ''' Same credential handling as the event log action, then starts a remote desktop client
     ''' against the resolved IP.
     ''' </summary>
-    Private Sub RDP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RDP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RDP.Click
 
         If GlobalVariables.MachineName <> "" Then
             Dim tempusername3 As String

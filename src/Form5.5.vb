@@ -227,7 +227,7 @@ Partial Public Class Form5
     End Sub
 
 #End Region
-    Private Sub GetSCCM2_Click(sender As Object, e As EventArgs)
+    Private Sub GetSCCM2_Click(sender As Object, e As EventArgs) Handles GetSCCM2.Click
         If GlobalVariables.MachineName = "" Then
             Exit Sub
         Else
@@ -305,7 +305,7 @@ Partial Public Class Form5
 
         Next
     End Sub
-    Private Sub cmdRefresh_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmdRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRefresh.Click
         If GlobalVariables.MachineName = "" Then
             Exit Sub
         Else

@@ -479,7 +479,7 @@ Partial Public Class Form5
         End If
     End Sub
 
-    Private Sub Button11_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         ' Create new connection to remote machine WMI provider
         Dim scope As ManagementScope
         Dim process As ManagementClass = Nothing

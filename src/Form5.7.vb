@@ -109,7 +109,7 @@ Partial Public Class Form5
 
     ' Datagrid RIGHT Selection Copy to Clipboard
 
-    Private Sub CopyToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CopyToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CopyToolStripMenuItem.Click
         'Copy to clipboard.
         Dim content As String = CType(DataGridView1.CurrentCell.Value, String)
         ' A null cell converts to Nothing, which VB compares equal to String.Empty. Empty and null
@@ -120,16 +120,16 @@ Partial Public Class Form5
 
     'copy greenlnkSD 
 
-    Private Sub CopyGreenlnkSD_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CopyGreenlnkSD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CopyGreenlnkSD.Click
         'Copy to clipboard.
-        Dim content As String = CType(GreenlnkSD.SelectedItem.ToString, String)
+        Dim content As String = CType(TorvevelSD.SelectedItem.ToString, String)
         ' Clipboard.SetText rejects an empty string, so blank items are skipped.
         If content <> String.Empty Then Clipboard.SetText(content)
     End Sub
 
 #Region "SCREEN CAPTURE"
 
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         Application.DoEvents()
         ' "%{PRTSC}" sends Alt+Print Screen, which puts an image of the active window on the
         ' clipboard. DoEvents beforehand lets the form finish painting first.
@@ -478,7 +478,7 @@ Partial Public Class Form5
     End Sub
 #End Region
 
-    Private Sub Minimise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Minimise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Minimise.Click
         Me.WindowState = FormWindowState.Minimized
     End Sub
 

@@ -33,7 +33,7 @@ Partial Public Class Form5
     ''' over WMI from root\ccm\SoftMgmtAgent, then opens that folder through its administrative
     ''' share.
     ''' </summary>
-    Private Sub openSCCMCache_Click(sender As Object, e As EventArgs)
+    Private Sub openSCCMCache_Click(sender As Object, e As EventArgs) Handles openSCCMCache.Click
         ' The guard tests MachineName, but every path below is built from txtpcname.
         If GlobalVariables.MachineName = "" Then
             Return
@@ -126,7 +126,7 @@ Partial Public Class Form5
     ''' Ends the process selected in lvwProcesses by starting taskkill on the remote PC through
     ''' Win32_Process.Create. The list is reloaded when the launch returns 0.
     ''' </summary>
-    Private Sub endprocessbutton_Click(sender As Object, e As EventArgs)
+    Private Sub endprocessbutton_Click(sender As Object, e As EventArgs) Handles endprocessbutton.Click
         If GlobalVariables.MachineName = "" Then
             Return
         End If

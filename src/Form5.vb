@@ -17,6 +17,11 @@ Partial Public Class Form5
     Friend WithEvents BackgroundWorkerSpinner As System.ComponentModel.BackgroundWorker
     Friend WithEvents MetroProgressBar As MetroFramework.Controls.MetroProgressBar
 
+    Public Sub New()
+        InitializeComponent()
+        PopulateComboboxList()
+    End Sub
+
     ''' <summary>
     ''' Fills DataGridViewDetails with label/value rows for the machine named by txtpcname. Nothing
     ''' happens while PCnameFordetails is empty.
@@ -380,7 +385,7 @@ Partial Public Class Form5
             End Try
 
             Dim myproc As Process() 'declare array  
-            myproc = Process.GetProcessesByName("RDT.exe") 'intialize array   
+            myproc = Process.GetProcessesByName("RDT") 'intialize array   
             Dim p As Process
             For Each p In myproc
 
