@@ -77,3 +77,61 @@ Public Class WshShell
         Return args
     End Function
 End Class
+
+<ProgId("WScript.Network")>
+Public Class WshNetwork
+    ' This program's connections, by local name, or by remote name when it has none.
+    Private Shared ReadOnly Connections As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+
+    ' \\pc\share[\folder] is the folder /pc/share[/folder]; \\pc\ipc$ is there when the PC is. A
+    ' stand-in PC (one with a description) accepts only its own account, given as domain\user.
+    Public Sub MapNetworkDrive(localName As String, remoteName As String, Optional updateProfile As Boolean = False, Optional user As String = "", Optional password As String = "")
+        Dim parts = remoteName.TrimStart("\"c).Split("\"c)
+        Dim pc = StandIn.PC.Load(parts(0))
+        If Not Directory.Exists("/" & parts(0)) Then Throw New COMException("The network path was not found.", &H80070035)
+        Dim ipc = String.Equals(parts.ElementAtOrDefault(1), "ipc$", StringComparison.OrdinalIgnoreCase)
+        If Not If(ipc, pc IsNot Nothing, Directory.Exists("/" & String.Join("/", parts))) Then Throw New COMException("The network name cannot be found.", &H80070043)
+        Dim account = If(user, "").Split("\"c)
+        If pc IsNot Nothing AndAlso Not pc.CheckAccount(If(account.Length > 1, account(0), ""), account.Last(), password) Then Throw New COMException("Access is denied.", &H80070005)
+        Connections.Add(If(localName <> "", localName, remoteName))
+    End Sub
+
+    Public Sub RemoveNetworkDrive(name As String, Optional force As Boolean = False, Optional updateProfile As Boolean = False)
+        If Not Connections.Remove(name) Then Throw New COMException("This network connection does not exist.", &H800708CA)
+    End Sub
+End Class
+
+<ProgId("WbemScripting.SWbemLocator")>
+Public Class SWbemLocator
+    ' Connects as WMI does to the stand-in PC at that address, failing as WMI does for no such PC,
+    ' another account (domain\user) or no such namespace.
+    Public Function ConnectServer(server As String, Optional ns As String = "root\cimv2", Optional user As String = "", Optional password As String = "") As Object
+        Dim pc = StandIn.PC.Load(server)
+        If pc Is Nothing Then Throw New COMException("The RPC server is unavailable.", &H800706BA)
+        Dim account = If(user, "").Split("\"c)
+        If Not pc.CheckAccount(If(account.Length > 1, account(0), ""), account.Last(), password) Then Throw New COMException("Access is denied.", &H80070005)
+        If pc.Namespace(ns) Is Nothing Then Throw New COMException("Invalid namespace", &H8004100E)
+        Return New SWbemServices With {.PC = pc}
+    End Function
+End Class
+
+Public Class SWbemServices
+    Friend PC As StandIn.PC
+
+    ' Only the registry provider's class is asked for.
+    Public Function [Get](path As String) As Object
+        If Not String.Equals(path, "StdRegProv", StringComparison.OrdinalIgnoreCase) Then Throw New COMException("Not found", &H80041002)
+        Return New StdRegProv With {.PC = PC}
+    End Function
+End Class
+
+Public Class StdRegProv
+    Friend PC As StandIn.PC
+
+    ' As in scripting WMI: returns the status code and gives the value through the last argument.
+    Public Function GetStringValue(hive As Object, key As String, valueName As String, Optional ByRef value As Object = Nothing) As Integer
+        Dim text As String = Nothing
+        GetStringValue = PC.GetStringValue(CLng(hive) And &HFFFFFFFFL, key, valueName, text)
+        value = text
+    End Function
+End Class
