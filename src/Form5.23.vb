@@ -117,7 +117,7 @@ Partial Public Class Form5
 
     ''' <summary>
     ''' On a 64-bit PC, puts RemCom's service program (RemComSvc.exe, beside RDT) into the PC's
-    ''' admin$\system32, from where remcom.exe starts its service, before RUNREMCOM runs it.
+    ''' admin$\System32, from where remcom.exe starts its service, before RUNREMCOM runs it.
     ''' </summary>
     Private Sub INSTALLREMCOMSVCx64()
         Try
@@ -129,7 +129,7 @@ Partial Public Class Form5
             Dim searcher As New ManagementObjectSearcher(New ManagementScope("\\" & txtpcname & "\root\cimv2", manager), New ObjectQuery("SELECT * FROM Win32_OperatingSystem"))
             For Each os As ManagementObject In searcher.Get()
                 If CStr(os("OSArchitecture")).Contains("64") Then
-                    File.Copy(Directory.GetCurrentDirectory() & "\RemComSvc.exe", "\\" & txtpcname & "\admin$\system32\RemComSvc.exe", True)
+                    File.Copy(Directory.GetCurrentDirectory() & "\RemComSvc.exe", "\\" & txtpcname & "\admin$\System32\RemComSvc.exe", True)
                 End If
             Next
         Catch

@@ -1,7 +1,7 @@
 Public Class StartTests
     <Fact>
     Public Sub LogInStoresTheAccountAndOpensForm5()
-        Dim form = LogIn("LAB", "rdtadmin", "Sample-Pass1")
+        Dim form = LogIn()
 
         Assert.Equal("LAB", GlobalVariables.domain)
         Assert.Equal("rdtadmin", GlobalVariables.username)
