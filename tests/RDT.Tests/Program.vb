@@ -135,20 +135,46 @@ Public Module Program
     ''' <summary>
     ''' Makes a stand-in PC at this address (127.x) with just the description given: its pc.xml
     ''' holds the tests' account and the namespaces and registry of body; its c$ drive, with the
-    ''' C$ and admin$ links, is empty. Its port 445 answers.
+    ''' C$ and admin$ links, holds empty files at the given Windows paths below C:\ (the programs
+    ''' that Win32_Process Create starts must be there). Its port 445 answers.
     ''' </summary>
-    Public Function MakePc(address As String, body As String) As String
+    Public Function MakePc(address As String, body As String, ParamArray files As String()) As String
         Dim folder = "/" & address
         If Directory.Exists(folder) Then Directory.Delete(folder, True)
         Directory.CreateDirectory(folder & "/c$/Windows/System32")
         symlink("c$", folder & "/C$")
         symlink("c$/Windows", folder & "/admin$")
-        File.WriteAllText(folder & "/pc.xml", "<pc><account domain=""" & Domain & """ user=""" & User & """ password=""" & Password & """ />" & body & "</pc>")
+        For Each file In files
+            Dim local = folder & "/c$/" & file.Replace("\", "/")
+            Directory.CreateDirectory(Path.GetDirectoryName(local))
+            IO.File.WriteAllText(local, "")
+        Next
+        IO.File.WriteAllText(folder & "/pc.xml", "<pc><account domain=""" & Domain & """ user=""" & User & """ password=""" & Password & """ />" & body & "</pc>")
         If Not listeners.ContainsKey(address) Then
             listeners(address) = New Net.Sockets.TcpListener(Net.IPAddress.Parse(address), 445)
             listeners(address).Start()
         End If
         Return folder
+    End Function
+
+    ''' <summary>
+    ''' Makes a PC as MakePc does, adding what the lookup reads (host name "PC" and the address's
+    ''' last number), logs in and looks it up. Returns Form5.
+    ''' </summary>
+    Public Function LookedUp(address As String, body As String, ParamArray files As String()) As Form5
+        If Not body.Contains("name=""root\cimv2""") Then body &= "<namespace name=""root\cimv2"" />"
+        MakePc(address, body & "<namespace name=""root\DEFAULT"" /><registry><key path=""HKLM\SYSTEM\CurrentControlSet\services\Tcpip\Parameters""><value name=""Hostname"">PC" & address.Split("."c).Last() & "</value></key></registry>", files)
+        Dim form = LogIn()
+        LookUp(form, address)
+        Return form
+    End Function
+
+    ''' <summary>Clicks a cell of a grid, as its user does to pick a row.</summary>
+    Public Function CellClick(grid As DataGridView, row As Integer, column As Integer, ParamArray replies As DialogResult()) As List(Of String)
+        Return Run(Sub()
+                       grid.CurrentCell = grid.Rows(row).Cells(column)
+                       GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(column, row)})
+                   End Sub, replies)
     End Function
 
     Private Declare Function symlink Lib "libc" (target As String, link As String) As Integer
