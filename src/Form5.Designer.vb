@@ -529,7 +529,7 @@ Partial Class Form5
         Me.ListViewProcessorUsageColumn2.Text = "% Processor Time"
         Me.ListViewProcessorUsageColumn2.Width = 120
         Me.TopPanel.Dock = System.Windows.Forms.DockStyle.Top
-        Me.TopPanel.Height = 40
+        Me.TopPanel.AutoSize = True
         Me.TopPanel.Name = "TopPanel"
         Me.PCNAME.Name = "PCNAME"
         Me.PCNAME.Width = 200
@@ -746,6 +746,7 @@ Partial Class Form5
         Me.DataGridViewDetails.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewDetails.AllowUserToAddRows = False
         Me.DataGridViewDetails.ReadOnly = True
+        Me.DataGridViewDetails.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewDetails.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColDetails_0, Me.ColDetails_1})
         Me.FlowDetails.Controls.Add(Me.DataGridViewDetails)
         Me.TabPageDetails.Name = "TabPageDetails"
@@ -785,6 +786,7 @@ Partial Class Form5
         Me.DataGridView1.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView1.AllowUserToAddRows = False
         Me.DataGridView1.ReadOnly = True
+        Me.DataGridView1.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView1.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col1_0, Me.Col1_1, Me.InstallDate, Me.Col1_3})
         Me.FlowSoftware.Controls.Add(Me.DataGridView1)
         Me.FlowSoftware.SetFlowBreak(Me.DataGridView1, True)
@@ -792,6 +794,7 @@ Partial Class Form5
         Me.DataGridView6.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView6.AllowUserToAddRows = False
         Me.DataGridView6.ReadOnly = True
+        Me.DataGridView6.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView6.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col6_0, Me.Col6_1, Me.Col6_2, Me.Col6_3})
         Me.FlowSoftware.Controls.Add(Me.DataGridView6)
         Me.TabPageSoftware.Name = "TabPageSoftware"
@@ -827,6 +830,7 @@ Partial Class Form5
         Me.DataGridView10.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView10.AllowUserToAddRows = False
         Me.DataGridView10.ReadOnly = True
+        Me.DataGridView10.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView10.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col10_0, Me.Col10_1, Me.Col10_2, Me.Col10_3})
         Me.FlowUpdates.Controls.Add(Me.DataGridView10)
         Me.TabPageUpdates.Name = "TabPageUpdates"
@@ -877,6 +881,7 @@ Partial Class Form5
         Me.DataGridView7.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView7.AllowUserToAddRows = False
         Me.DataGridView7.ReadOnly = True
+        Me.DataGridView7.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView7.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col7_0, Me.Col7_1, Me.Col7_2, Me.Col7_3})
         Me.FlowServices.Controls.Add(Me.DataGridView7)
         Me.TabPageServices.Name = "TabPageServices"
@@ -1329,6 +1334,7 @@ Partial Class Form5
         Me.DataGridViewDisk2.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewDisk2.AllowUserToAddRows = False
         Me.DataGridViewDisk2.ReadOnly = True
+        Me.DataGridViewDisk2.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewDisk2.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColDisk2_0, Me.Model, Me.SerialNumber, Me.ColDisk2_3, Me.ColDisk2_4})
         Me.FlowDisks.Controls.Add(Me.DataGridViewDisk2)
         Me.FlowDisks.SetFlowBreak(Me.DataGridViewDisk2, True)
@@ -1336,6 +1342,7 @@ Partial Class Form5
         Me.DataGridViewDisk.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewDisk.AllowUserToAddRows = False
         Me.DataGridViewDisk.ReadOnly = True
+        Me.DataGridViewDisk.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewDisk.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Drive, Me.ColDisk_1, Me.ColDisk_2, Me.FreeSpace, Me.ColDisk_4, Me.ColDisk_5, Me.ColDisk_6})
         Me.FlowDisks.Controls.Add(Me.DataGridViewDisk)
         Me.TabPageDisks.Name = "TabPageDisks"
@@ -1380,6 +1387,7 @@ Partial Class Form5
         Me.DataGridViewPrinters.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewPrinters.AllowUserToAddRows = False
         Me.DataGridViewPrinters.ReadOnly = True
+        Me.DataGridViewPrinters.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewPrinters.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColPrinters_0, Me.ColPrinters_1, Me.ColPrinters_2})
         Me.FlowUser.Controls.Add(Me.DataGridViewPrinters)
         Me.FlowUser.SetFlowBreak(Me.DataGridViewPrinters, True)
@@ -1387,6 +1395,7 @@ Partial Class Form5
         Me.DataGridViewNetwork.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewNetwork.AllowUserToAddRows = False
         Me.DataGridViewNetwork.ReadOnly = True
+        Me.DataGridViewNetwork.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewNetwork.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColNetwork_0, Me.ColNetwork_1, Me.ColNetwork_2})
         Me.FlowUser.Controls.Add(Me.DataGridViewNetwork)
         Me.FlowUser.SetFlowBreak(Me.DataGridViewNetwork, True)
@@ -1394,6 +1403,7 @@ Partial Class Form5
         Me.DataGridViewODBC.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewODBC.AllowUserToAddRows = False
         Me.DataGridViewODBC.ReadOnly = True
+        Me.DataGridViewODBC.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewODBC.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColODBC_0, Me.ColODBC_1, Me.ColODBC_2})
         Me.FlowUser.Controls.Add(Me.DataGridViewODBC)
         Me.TabPageUser.Name = "TabPageUser"
@@ -1644,6 +1654,7 @@ Partial Class Form5
         Me.DataGridView9.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView9.AllowUserToAddRows = False
         Me.DataGridView9.ReadOnly = True
+        Me.DataGridView9.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView9.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col9_0, Me.Col9_1, Me.Col9_2, Me.Status, Me.Col9_4, Me.Col9_5})
         Me.DataGridView9.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TabPageHistory.Name = "TabPageHistory"
@@ -1654,6 +1665,7 @@ Partial Class Form5
         Me.DataGridView8.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView8.AllowUserToAddRows = False
         Me.DataGridView8.ReadOnly = True
+        Me.DataGridView8.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView8.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.AdvID, Me.Col8_1, Me.Col8_2, Me.Col8_3, Me.Col8_4, Me.Col8_5, Me.Col8_6})
         Me.DataGridView8.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TabPageMachineAdverts.Name = "TabPageMachineAdverts"
@@ -1664,6 +1676,7 @@ Partial Class Form5
         Me.DataGridView25.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView25.AllowUserToAddRows = False
         Me.DataGridView25.ReadOnly = True
+        Me.DataGridView25.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView25.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col25_0, Me.Col25_1, Me.Col25_2, Me.Col25_3, Me.Col25_4, Me.Col25_5, Me.Col25_6})
         Me.DataGridView25.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TabPageUserAdverts.Name = "TabPageUserAdverts"
@@ -1674,6 +1687,7 @@ Partial Class Form5
         Me.DataGridViewSCCMRunning.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridViewSCCMRunning.AllowUserToAddRows = False
         Me.DataGridViewSCCMRunning.ReadOnly = True
+        Me.DataGridViewSCCMRunning.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridViewSCCMRunning.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColSCCMRunning_0, Me.ColSCCMRunning_1, Me.ColSCCMRunning_2, Me.ColSCCMRunning_3, Me.Runningstate})
         Me.DataGridViewSCCMRunning.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TabPageRunning.Name = "TabPageRunning"
@@ -1684,6 +1698,7 @@ Partial Class Form5
         Me.DataGridView11.Size = New System.Drawing.Size(1180, 260)
         Me.DataGridView11.AllowUserToAddRows = False
         Me.DataGridView11.ReadOnly = True
+        Me.DataGridView11.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView11.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Col11_0, Me.Col11_1, Me.Col11_2, Me.Col11_3})
         Me.DataGridView11.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TabPageTaskSequences.Name = "TabPageTaskSequences"
@@ -1704,7 +1719,8 @@ Partial Class Form5
         Me.PackageMenu.Name = "PackageMenu"
         Me.TorvevelSD.ContextMenuStrip = Me.PackageMenu
         Me.BackgroundWorkerSpinner.WorkerSupportsCancellation = True
-        Me.ClientSize = New System.Drawing.Size(1260, 960)
+        Me.ClientSize = New System.Drawing.Size(1240, 940)
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Controls.Add(Me.TabControl1)
         Me.Controls.Add(Me.TopPanel)
         Me.HelpButton = True
