@@ -51,7 +51,7 @@ Public Module Program
                 End If
             End Sub)
         Dim shown = WaitFor(Function() Application.OpenForms.OfType(Of Form5)().FirstOrDefault(Function(f) f.Visible))
-        If activations = 0 Then AddHandler shown.Activated, Sub() activations += 1
+        Hook(shown)
         ' The window manager activates it once it shows; that activation is waited for, so that it
         ' does not start a lookup of its own behind the test's.
         If firstLogIn Then
@@ -99,6 +99,9 @@ Public Module Program
         For Each f In Application.OpenForms.OfType(Of Form5)()
             WaitFor(Function() If(f.BackgroundWorkerSpinner.IsBusy, Nothing, f))
         Next
+        For Each f In Application.OpenForms.OfType(Of Form5)()
+            Hook(f)
+        Next
         Dim before = activations
         Dim done = first.BeginInvoke(action)
         While Not done.IsCompleted
@@ -118,6 +121,12 @@ Public Module Program
     End Function
 
     Private activations As Integer
+    Private ReadOnly hooked As New HashSet(Of Form5)
+
+    ''' <summary>Counts the activations of each Form5 RDT makes.</summary>
+    Private Sub Hook(form As Form5)
+        If hooked.Add(form) Then AddHandler form.Activated, Sub() activations += 1
+    End Sub
     Private ReadOnly opened As New Dictionary(Of Form, DateTime)
 
     ''' <summary>Answers the boxes open for 0.6 s or more, as a person would, not sooner.</summary>
