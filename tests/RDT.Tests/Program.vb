@@ -19,7 +19,7 @@ Public Module Program
     ''' <summary>Starts RDT once, as My.Application does, and returns its first form.</summary>
     Public Function Start() As Form1
         If ui Is Nothing Then
-            Dim here = AppDomain.CurrentDomain.BaseDirectory
+            Dim here = Path.GetDirectoryName(GetType(Program).Assembly.Location)
             Environment.CurrentDirectory = here
             Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(here, "../../../../../stubs/Programs/bin/Debug/net48/path")) & ":" & Environment.GetEnvironmentVariable("PATH"))
             Environment.SetEnvironmentVariable("RDT_STANDIN_JOURNAL", JournalFile)
