@@ -207,7 +207,7 @@ Partial Public Class Form5
             End Try
             Dim torvevelpackage As DirectoryInfo
             For Each torvevelpackage In torveveldirectory
-                TorvevelSD.Items.Add(torvevelpackage)
+                TorvevelSD.Items.Add(torvevelpackage.Name)
             Next
             PCNAME.Focus()
         End If

@@ -290,14 +290,17 @@ Partial Public Class Form5
             ' files and subfolders, so the copy can write there.
             Dim di As New DirectoryInfo(sFileLocal)
             Dim ds As New System.Security.AccessControl.DirectorySecurity
-            ds = di.GetAccessControl()
-            ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule _
-                             (DirectoryAndUser, System.Security.AccessControl.FileSystemRights.FullControl, _
-                             System.Security.AccessControl.InheritanceFlags.ObjectInherit Or _
-                             System.Security.AccessControl.InheritanceFlags.ContainerInherit, _
-                             System.Security.AccessControl.PropagationFlags.None, _
-                             System.Security.AccessControl.AccessControlType.Allow))
-            di.SetAccessControl(ds)
+            ' Windows file security: the stand-in PC's folders off Windows have none.
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                ds = di.GetAccessControl()
+                ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule _
+                                 (DirectoryAndUser, System.Security.AccessControl.FileSystemRights.FullControl, _
+                                 System.Security.AccessControl.InheritanceFlags.ObjectInherit Or _
+                                 System.Security.AccessControl.InheritanceFlags.ContainerInherit, _
+                                 System.Security.AccessControl.PropagationFlags.None, _
+                                 System.Security.AccessControl.AccessControlType.Allow))
+                di.SetAccessControl(ds)
+            End If
 
             Dim sw As New System.IO.StreamWriter("\\" + txtpcname + "\c$\Program Files\RDT\CopyLocal.bat")
 
@@ -389,14 +392,17 @@ Partial Public Class Form5
             Dim DirectoryAndUser As String = domain + "\" + username
             Dim di As New DirectoryInfo(sFileLocal)
             Dim ds As New System.Security.AccessControl.DirectorySecurity
-            ds = di.GetAccessControl()
-            ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule _
-                             (DirectoryAndUser, System.Security.AccessControl.FileSystemRights.FullControl, _
-                             System.Security.AccessControl.InheritanceFlags.ObjectInherit Or _
-                             System.Security.AccessControl.InheritanceFlags.ContainerInherit, _
-                             System.Security.AccessControl.PropagationFlags.None, _
-                             System.Security.AccessControl.AccessControlType.Allow))
-            di.SetAccessControl(ds)
+            ' Windows file security: the stand-in PC's folders off Windows have none.
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                ds = di.GetAccessControl()
+                ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule _
+                                 (DirectoryAndUser, System.Security.AccessControl.FileSystemRights.FullControl, _
+                                 System.Security.AccessControl.InheritanceFlags.ObjectInherit Or _
+                                 System.Security.AccessControl.InheritanceFlags.ContainerInherit, _
+                                 System.Security.AccessControl.PropagationFlags.None, _
+                                 System.Security.AccessControl.AccessControlType.Allow))
+                di.SetAccessControl(ds)
+            End If
 
             Dim sw As New System.IO.StreamWriter("\\" + txtpcname + "\c$\Program Files\RDT\CopyLocalPAEXEC.bat")
 
