@@ -12,6 +12,20 @@ Public Class LookupTests
         Assert.Equal("lab\jsmith", form.userdomainComboBox.Text)
         Assert.Equal(Drawing.Color.Green, form.AliveButton.BackColor)
     End Sub
+
+    <Fact>
+    Public Sub RebootNeededFollowsPendingFileRenameOperations()
+        Const Key = "<registry><key path=""HKLM\SYSTEM\CurrentControlSet\Control\Session Manager"">{0}</key></registry>"
+        Dim form = LookedUp("127.0.41.1", String.Format(Key, "<value name=""PendingFileRenameOperations"">\??\C:\x.tmp</value>"))
+
+        Assert.Equal("Reboot Needed", form.Reboot.Text)
+        For Each label In {form.Label50, form.Label51, form.Label52, form.Label53, form.Label54, form.Label55, form.Label56, form.Label59, form.Label62, form.Label11, form.Label13, form.Label17, form.Label28, form.Label29, form.Label191}
+            Assert.Equal("127.0.41.1", label.Text)
+        Next
+
+        LookedUp("127.0.41.1", String.Format(Key, ""))
+        Assert.Equal(" ", form.Reboot.Text)
+    End Sub
 End Class
 
 Public Class LookupFailureTests
