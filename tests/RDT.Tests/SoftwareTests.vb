@@ -1,0 +1,30 @@
+Public Class SoftwareTests
+    Private Const Pc = "127.0.41.3"
+    Private Const Uninstall = "<registry><key path=""HKLM\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\{Z}""><value name=""DisplayName"">Zeta App</value><value name=""DisplayVersion"">2.0</value><value name=""InstallDate"">20230320</value></key>" &
+        "<key path=""HKLM\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\KB1""><value name=""DisplayName"">Security Update for Windows (KB1)</value></key>" &
+        "<key path=""HKLM\SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Uninstall\Alpha""><value name=""DisplayName"">Alpha Tool</value><value name=""DisplayVersion"">1.0</value></key>" &
+        "<key path=""HKLM\SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Uninstall\KB2""><value name=""DisplayName"">Update for Office (KB2)</value></key></registry>"
+
+    <Fact>
+    Public Sub SoftwareListShowsBothViewsWithoutUpdatesSorted()
+        Dim form = LookedUp(Pc, Uninstall)
+
+        Click(form.GetSoftwareList)
+
+        Assert.Equal({"Alpha Tool|1.0||Alpha", "Zeta App|2.0|" & CStr(#3/20/2023#) & "|{Z}"}, Lines(form.DataGridView1))
+    End Sub
+
+    <Fact>
+    Public Sub UninstallRunsTheSelectedRowsCommandOnlyWhenConfirmed()
+        Dim form = LookedUp(Pc, Uninstall, "Windows\System32\msiexec.exe")
+        Click(form.GetSoftwareList)
+        CellClick(form.DataGridView1, 1, 0)
+        Const Command = "MSIEXEC.EXE /x {Z} REBOOT=REALLYSUPPRESS /qn /l*v c:\windows\installer\{Z}_Remove.log"
+
+        Assert.Equal({"Are you sure you want to Remove the software using this command:" & Command & " ?"}, Click(form.MSIUNINSTALL, DialogResult.No))
+        Assert.Empty(XDocument.Load("/" & Pc & "/pc.xml").Descendants("Win32_Process"))
+
+        Click(form.MSIUNINSTALL, DialogResult.Yes)
+        Assert.Equal({Command}, XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value))
+    End Sub
+End Class
