@@ -29,6 +29,13 @@ Public Class ExportsTests
     End Sub
 
     <Fact>
+    Public Sub ProcessListIsExported()
+        Dim form = LookedUp(Pc, "")
+        Run(Sub() form.lvwProcesses.Items.Add(New ListViewItem({"notepad.exe", "4120", "LAB\jsmith", "C:\notepad.exe"})))
+        Assert.Equal({"PC2", Pc, " ", "Name,Process ID,Owner,Path", "notepad.exe,4120,LAB\jsmith,C:\notepad.exe", ""}, Export(form.Exporttaskmanager))
+    End Sub
+
+    <Fact>
     Public Sub DisksAreExportedBothGrids()
         Dim form = LookedUp(Pc, "")
         Run(Sub()

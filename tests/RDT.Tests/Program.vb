@@ -21,6 +21,8 @@ Public Module Program
         If ui Is Nothing Then
             Dim here = Path.GetDirectoryName(GetType(Program).Assembly.Location)
             Environment.CurrentDirectory = here
+            ' Windows names are not case-sensitive: C:\ is the same folder as c:\ (see the start command).
+            symlink("c:", Path.Combine(here, "C:"))
             Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(here, "../../../../../stubs/Programs/bin/Debug/net48/path")) & ":" & Environment.GetEnvironmentVariable("PATH"))
             Environment.SetEnvironmentVariable("RDT_STANDIN_JOURNAL", JournalFile)
             ui = New Thread(Sub() RDT.My.MyApplication.Main(New String() {}))
