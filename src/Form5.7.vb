@@ -151,6 +151,8 @@ Partial Public Class Form5
         BackgroundWorkerSpinner.RunWorkerAsync()
 
         If MachineName = "" Then
+            BackgroundWorkerSpinner.CancelAsync()
+            MetroProgressBar.Hide()
         Else
             ' With On Error Resume Next, a failing line is skipped and the next one runs. A failed
             ' Connect therefore raises nothing, which is why IsConnected is checked again below. A

@@ -29,3 +29,16 @@ Public Class DisksTests
         Assert.Equal({String.Format(Command, "D"), String.Format(Command, "E")}, XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value))
     End Sub
 End Class
+
+Public Class DisksWithoutPcTests
+    <Fact>
+    Public Sub DiskDetailsWithNoPcLookedUpStopsItsSpinner()
+        Dim form = LogIn()
+        LookUp(form, "nosuchpc.invalid")
+
+        Click(form.DISK_DETAILS)
+
+        WaitFor(Function() If(form.BackgroundWorkerSpinner.IsBusy, Nothing, form))
+        Assert.False(form.MetroProgressBar.Visible)
+    End Sub
+End Class
