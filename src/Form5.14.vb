@@ -379,7 +379,7 @@ Partial Public Class Form5
                     If ProgramName = "*" Then
                         ' Rows take their style from RowTemplate when added, so the colour must be
                         ' set before Rows.Add.
-                        DataGridView25.RowTemplate.DefaultCellStyle.ForeColor = Color.Orange
+                        DataGridView25.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Orange}
                         ProgramName = "* (TASK SEQUENCE/TASK SEQUENCE ACTION!)"
                         Dim comment As String = d("PRG_Comment")
                     End If
@@ -388,7 +388,7 @@ Partial Public Class Form5
                     ' ID, package name, content size, source version, program name, user name.
                     DataGridView25.Rows.Add(APPName, uniqueAPPID, APPPackageID, AppICON, PackageSize, ProgramName, GlobalVariables.LoggedOnUserNameOnly)
                     ' Reset after each add so only task-sequence rows stay orange.
-                    DataGridView25.RowTemplate.DefaultCellStyle.ForeColor = Color.Black
+                    DataGridView25.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Black}
                     Try
                         ' Re-sorts by the third column, package name, after every row. Sort errors
                         ' are ignored so one failure does not stop the listing.

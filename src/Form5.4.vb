@@ -388,7 +388,7 @@ Partial Public Class Form5
                 If ProgName = "*" Then
                     ' Rows.Add copies the row template's style, so the colour must be set before
                     ' the add.
-                    DataGridView8.RowTemplate.DefaultCellStyle.ForeColor = Color.Orange
+                    DataGridView8.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Orange}
                     ProgName = "* (TASK SEQUENCE/TASK SEQUENCE ACTION!)"
                     CommandLine = objObjectCollectionWmi("PRG_Comment")
                 End If
@@ -396,7 +396,7 @@ Partial Public Class Form5
                 DataGridView8.Rows.Add(RefADVID, RefPkg, RefPkgNme, size, SourceVe, ProgName, CommandLine)
                 ' The colour is reset after every add so that later ordinary rows do not inherit
                 ' orange.
-                DataGridView8.RowTemplate.DefaultCellStyle.ForeColor = Color.Black
+                DataGridView8.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Black}
 
             Next
             Try

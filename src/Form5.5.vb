@@ -122,10 +122,10 @@ Partial Public Class Form5
                             End If
                             'If the job failed turn it red in the grid.
                             If SOF = "Failure" Then
-                                DataGridView9.RowTemplate.DefaultCellStyle.ForeColor = Color.Red
+                                DataGridView9.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Red}
                             End If
                             DataGridView9.Rows.Add(updatename, progid, runstart, SOF, codes, reason)
-                            DataGridView9.RowTemplate.DefaultCellStyle.ForeColor = Color.Black
+                            DataGridView9.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Black}
                         Next
                     Catch
                         'no keys found exit
@@ -204,10 +204,10 @@ Partial Public Class Form5
                             End If
                             'If the job failed turn it red in the grid.
                             If SOF = "Failure" Then
-                                DataGridView9.RowTemplate.DefaultCellStyle.ForeColor = Color.Red
+                                DataGridView9.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Red}
                             End If
                             DataGridView9.Rows.Add(updatename, progid, runstart, SOF, codes, reason)
-                            DataGridView9.RowTemplate.DefaultCellStyle.ForeColor = Color.Black
+                            DataGridView9.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Black}
                         Next
                     Catch
                         'no keys found exit

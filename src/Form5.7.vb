@@ -560,11 +560,11 @@ Partial Public Class Form5
                     ' Rows.Add copies the row template's style into the new row. Setting the
                     ' template colour before the add makes only this row orange, and the reset
                     ' after the add keeps later rows black.
-                    DataGridView11.RowTemplate.DefaultCellStyle.ForeColor = Color.Orange
+                    DataGridView11.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Orange}
                 End If
 
                 DataGridView11.Rows.Add(ADV_AdvertisementID, PKG_PackageID, PKG_Name, ADV_ADF_Published)
-                DataGridView11.RowTemplate.DefaultCellStyle.ForeColor = Color.Black
+                DataGridView11.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Black}
 
             Next
 

@@ -14,12 +14,9 @@ Public Class SccmTests
         Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToArray()
     End Function
 
-    ' The rows the job adds in this colour, noted as each is added: under Mono a row made from the
-    ' row template shares the template's style, so the colour does not stay on the row.
-    Private Shared Function Coloured(grid As DataGridView, colour As Drawing.Color) As List(Of DataGridViewRow)
-        Dim found As New List(Of DataGridViewRow)
-        Run(Sub() AddHandler grid.RowsAdded, Sub(s, e) If grid.Rows(e.RowIndex).DefaultCellStyle.ForeColor = colour Then found.Add(grid.Rows(e.RowIndex)))
-        Return found
+    ' The first cells of the rows shown in this colour.
+    Private Shared Function Coloured(grid As DataGridView, colour As Drawing.Color) As String()
+        Return grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.DefaultCellStyle.ForeColor = colour).Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
     End Function
 
     Private Shared Function Pc() As Xml.Linq.XDocument
@@ -34,13 +31,12 @@ Public Class SccmTests
     <Fact>
     Public Sub MachineAdvertsAreSortedByPackageWithTaskSequencesOrange()
         Dim form = LookedUp(Address, Policy)
-        Dim orange = Coloured(form.DataGridView8, Drawing.Color.Orange)
 
         Assert.Empty(Click(form.GETSCCM))
 
         Assert.Equal({"ABC20002|ABC00015|7-Zip|1500|1|Install|msiexec", "ABC20001|ABC00012|Office 2010|712000|3|Install|setup.exe",
                       "ABC20003|ABC00020|Windows 7 Refresh|0|1|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|Refresh"}, Rows(form.DataGridView8))
-        Assert.Equal({"ABC20003"}, orange.Select(Function(r) r.Cells(0).Value))
+        Assert.Equal({"ABC20003"}, Coloured(form.DataGridView8, Drawing.Color.Orange))
     End Sub
 
     <Fact>
@@ -77,25 +73,23 @@ Public Class SccmTests
             "<value name=""_ProgramID"">" & program & "</value><value name=""_RunStartTime"">" & start & "</value><value name=""_State"">" & state & "</value><value name=""SuccessOrFailureCode"">0</value></key>"
         Dim form = LookedUp(Address, "<registry>" & key("", "ABC00012", "Install", "2024-06-10 08:20:00", "Success") & key("", "ABC00020", "*", "2024-06-03 09:00:00", "Failure") &
                              key("Wow6432Node\", "ABC00015", "Install", "2024-06-05 10:30:00", "Success") & "</registry>")
-        Dim red = Coloured(form.DataGridView9, Drawing.Color.Red)
 
         Assert.Empty(Click(form.GetSCCM2))
 
         Assert.Equal({"ABC00012|Install|" & CDate("2024-06-10 08:20").ToString() & "|Success|0|",
                       "ABC00015|Install|" & CDate("2024-06-05 10:30").ToString() & "|Success|0|",
                       "ABC00020|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|" & CDate("2024-06-03 09:00").ToString() & "|Failure|0|"}, Rows(form.DataGridView9))
-        Assert.Equal({"ABC00020"}, red.Select(Function(r) r.Cells(0).Value))
+        Assert.Equal({"ABC00020"}, Coloured(form.DataGridView9, Drawing.Color.Red))
     End Sub
 
     <Fact>
     Public Sub TaskSequencesAreSortedByPackageWithPublishedOnesOrange()
         Dim form = LookedUp(Address, Policy)
-        Dim orange = Coloured(form.DataGridView11, Drawing.Color.Orange)
 
         Assert.Empty(Click(form.GetSCCMTaskSequences))
 
         Assert.Equal({"ABC20004|ABC00021|Windows 10 Upgrade|True", "ABC20003|ABC00020|Windows 7 Refresh|False"}, Rows(form.DataGridView11))
-        Assert.Equal({"ABC20004"}, orange.Select(Function(r) r.Cells(0).Value))
+        Assert.Equal({"ABC20004"}, Coloured(form.DataGridView11, Drawing.Color.Orange))
     End Sub
 
     <Fact>

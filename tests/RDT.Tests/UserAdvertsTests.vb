@@ -5,12 +5,13 @@ Public Class UserAdvertsTests
     Private Const Schedules = "<namespace name=""root\ccm\policy\S_1_5_21_10_20_30_1201\actualconfig""><CCM_Scheduler_ScheduledMessage><ScheduledMessageID>LAB20002-LAB00002-2B</ScheduledMessageID></CCM_Scheduler_ScheduledMessage><CCM_Scheduler_ScheduledMessage><ScheduledMessageID>LAB20001-LAB00001-1A</ScheduledMessageID></CCM_Scheduler_ScheduledMessage></namespace>"
 
     <Fact>
-    Public Sub UserAdvertsAreListedByPackageNameWithTaskSequencesNamed()
+    Public Sub UserAdvertsAreListedByPackageNameWithTaskSequencesOrange()
         Dim form = LookedUp(Address, LoggedOn("ann") & Adverts.Replace("</namespace>", TaskSequence & "</namespace>"))
 
         Assert.Empty(Click(form.AdvertisementsUser))
 
         Assert.Equal({"LAB20002|LAB00002|Deploy|0|1|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|ann", "LAB20001|LAB00001|Viewer|10|2|Install|ann"}, Rows(form.DataGridView25))
+        Assert.Equal({Drawing.Color.Orange, Drawing.Color.Black}, form.DataGridView25.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.DefaultCellStyle.ForeColor))
     End Sub
 
     <Fact>
