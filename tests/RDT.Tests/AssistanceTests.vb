@@ -2,17 +2,13 @@ Public Class AssistanceTests
     Private Const Pc = "127.0.62.3"
     Private Shared ReadOnly Programs As String() = {"Windows\System32\cmd.exe", "Windows\System32\taskkill.exe"}
 
-    Private Shared Function Started() As IEnumerable(Of String)
-        Return XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value)
-    End Function
-
     <Fact>
     Public Sub InstallStopsTheOldCopyMakesTheFolderAndCopiesThePackage()
         Dim form = LookedUp(Pc, "", Programs)
 
         Assert.Empty(Click(form.InstallVNC))
 
-        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE", "CMD /C MD C:\Remote_Assistance", "cmd /c cacls C:\Remote_Assistance /T /E /C /G Users:R"}, Started())
+        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE", "CMD /C MD C:\Remote_Assistance", "cmd /c cacls C:\Remote_Assistance /T /E /C /G Users:R"}, Commands(Pc))
         For Each file In {"Remote_Assistance.exe", "SecureVNCPlugin.dsm", "ultravnc.ini"}
             Assert.Equal(IO.File.ReadAllBytes(file), IO.File.ReadAllBytes("/" & Pc & "/c$/Remote_Assistance/" & file))
         Next
@@ -24,7 +20,7 @@ Public Class AssistanceTests
 
         Assert.Equal({Pc & ": Can't create the directory. Path not found"}, Click(form.InstallVNC))
 
-        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE"}, Started())
+        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE"}, Commands(Pc))
         Assert.True(IO.File.Exists("/" & Pc & "/c$/Remote_Assistance/Remote_Assistance.exe"))
     End Sub
 
@@ -44,6 +40,6 @@ Public Class AssistanceTests
 
         Assert.Empty(Click(form.CloseVNC))
 
-        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE", "CMD /C RD /S /Q C:\Remote_Assistance"}, Started())
+        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE", "CMD /C RD /S /Q C:\Remote_Assistance"}, Commands(Pc))
     End Sub
 End Class

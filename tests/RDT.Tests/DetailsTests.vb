@@ -49,10 +49,3 @@ Public Class DetailsTests
         Assert.Equal({"Network Adapter|Contoso's NIC", "Network Driver Version|12.18", "Network Driver Date|" & CStr(#8/14/2019#.ToLocalTime())}, Lines(form.DataGridViewDetails))
     End Sub
 End Class
-
-Friend Module Grids
-    ''' <summary>A grid's rows, each as its cells' text joined with "|".</summary>
-    Function Lines(grid As DataGridView) As String()
-        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToArray()
-    End Function
-End Module

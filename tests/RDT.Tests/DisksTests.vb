@@ -26,7 +26,7 @@ Public Class DisksTests
         Click(form.Button14)
 
         Const Command = "cmd /c reg add ""HKLM\SYSTEM\CurrentControlSet\Control\Session Manager\Memory Management"" /v PagingFiles /t REG_MULTI_SZ /d ""C:\pagefile.sys 64 64\0{0}:\pagefile.sys 12288 12288"" /f"
-        Assert.Equal({String.Format(Command, "D"), String.Format(Command, "E")}, XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value))
+        Assert.Equal({String.Format(Command, "D"), String.Format(Command, "E")}, Commands(Pc))
     End Sub
 End Class
 

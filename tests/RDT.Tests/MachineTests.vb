@@ -1,10 +1,6 @@
 Public Class MachineTests
     Private Const Pc = "127.0.41.6"
 
-    Private Shared Function Commands() As IEnumerable(Of String)
-        Return XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value)
-    End Function
-
     <Fact>
     Public Sub LastBootTimeIsThePrimaryOsBootTime()
         Dim form = LookedUp(Pc, "<namespace name=""root\cimv2""><Win32_OperatingSystem><LastBootUpTime>20240611073000.000000+000</LastBootUpTime><Primary type=""Boolean"">True</Primary></Win32_OperatingSystem></namespace>")
@@ -33,7 +29,7 @@ Public Class MachineTests
         Dim shown = Click(form.ForceReboot, DialogResult.Yes)
 
         Assert.Equal({"Are you sure you want to ""Force - Restart"" the remote PC : " & Pc & " ?", "Shutdown request accepted by remote PC!"}, shown)
-        Assert.Equal({"Shutdown /f /r"}, Commands())
+        Assert.Equal({"Shutdown /f /r"}, Commands(Pc))
     End Sub
 
     <Fact>
@@ -48,6 +44,6 @@ Public Class MachineTests
         Dim form = LookedUp(Pc, "", "Windows\System32\cmd.exe")
 
         Assert.Empty(Click(form.Button11))
-        Assert.Equal({"cmd /c reg add HKLM\Software\Classes\Installer\Products\9040210900063d11c8ef10054038389c\Sourcelist\Net /v 1 /t REG_EXPAND_SZ /d ""\\fileserver.example\software\Applications\Office2003SP2"" /f"}, Commands())
+        Assert.Equal({"cmd /c reg add HKLM\Software\Classes\Installer\Products\9040210900063d11c8ef10054038389c\Sourcelist\Net /v 1 /t REG_EXPAND_SZ /d ""\\fileserver.example\software\Applications\Office2003SP2"" /f"}, Commands(Pc))
     End Sub
 End Class

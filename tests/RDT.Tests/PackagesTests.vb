@@ -84,7 +84,7 @@ Public Class PackagesTests
         Assert.Matches("^Copy process started at : .* : with a process Id of : 4$", shown(1))
         Assert.Equal({"Please check the files have finished copying to \\" & Pc & "\program Files\RDT\RDT\7zip", "Copy complete? Do you want to Run : setup.exe /quiet ""a b"" : command line now ?", "The remote package run of 7zip on PC " & Pc & " finished with ExitCode : 0"}, shown.Skip(2))
         Assert.Equal({"set SEE_MASK_NOZONECHECKS=1", "net use Z: """ & Share & "\7zip"" /user:%1\%2 %3", "ROBOCOPY Z:\ ""C:\Program Files\RDT\RDT\7zip"" /S /E /Z", "net use Z: /DELETE /YES", "EXIT 0"}, File.ReadAllLines(Rdt & "CopyLocal.bat"))
-        Assert.Equal({"""C:\Program Files\RDT\CopyLocal.bat"" LAB rdtadmin Sample-Pass1"}, XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value))
+        Assert.Equal({"""C:\Program Files\RDT\CopyLocal.bat"" LAB rdtadmin Sample-Pass1"}, Commands(Pc))
         Assert.Equal({"set SEE_MASK_NOZONECHECKS=1", "cd /d ""%~dp0\RDT\7zip""", "setup.exe /quiet ""a b""", "set errortrack=%ERRORLEVEL%", "EXIT %errortrack%"}, installAny)
         Assert.Equal({"remcom.exe \\" & Pc & " ""c:\Program Files\RDT\InstallAny.bat"""}, Journal())
         Assert.False(File.Exists(Rdt & "InstallAny.bat"))

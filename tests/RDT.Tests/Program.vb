@@ -190,6 +190,16 @@ Public Module Program
 
     Private Declare Function symlink Lib "libc" (target As String, link As String) As Integer
 
+    ''' <summary>A grid's rows, each as its cells' text joined with "|".</summary>
+    Public Function Lines(grid As DataGridView) As String()
+        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToArray()
+    End Function
+
+    ''' <summary>The command lines Win32_Process Create started on the stand-in PC at this address.</summary>
+    Public Function Commands(address As String) As String()
+        Return XDocument.Load("/" & address & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value).ToArray()
+    End Function
+
     ''' <summary>The lines the stand-in programs wrote since the journal was last cleared.</summary>
     Public Function Journal() As String()
         Return If(File.Exists(JournalFile), File.ReadAllLines(JournalFile), New String() {})

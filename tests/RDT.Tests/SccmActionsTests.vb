@@ -3,10 +3,6 @@ Public Class SccmActionsTests
     Private Const Address = "127.0.5.2", Wmic = "Windows\System32\wbem\WMIC.exe"
 
     ' The command lines of the processes started on the PC, in order.
-    Private Shared Function Commands() As String()
-        Return Xml.Linq.XDocument.Load("/" & Address & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value).ToArray()
-    End Function
-
     <Fact>
     Public Sub EachClientActionTriggersItsScheduleAndSaysSo()
         Dim form = LookedUp(Address, "", Wmic)
@@ -20,9 +16,9 @@ Public Class SccmActionsTests
         For Each a In actions
             Assert.Empty(Click(a.Item1))
             Assert.Equal("Successful trigger of '" & a.Item4 & "'", a.Item3.Text)
-            Assert.Equal("WMIC /node:" & Address & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule ""{00000000-0000-0000-0000-000000000" & a.Item2 & "}"" /NOINTERACTIVE", Commands().Last())
+            Assert.Equal("WMIC /node:" & Address & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule ""{00000000-0000-0000-0000-000000000" & a.Item2 & "}"" /NOINTERACTIVE", Commands(Address).Last())
         Next
-        Assert.Equal(actions.Length, Commands().Length)
+        Assert.Equal(actions.Length, Commands(Address).Length)
     End Sub
 
     <Fact>
@@ -33,7 +29,7 @@ Public Class SccmActionsTests
         Assert.Equal({"PC 01: Invalid computer name."}, Click(form.Button168))
         Run(Sub() GlobalVariables.txtpcname = "PC 01")
         Assert.Equal({"Invalid computer name."}, Click(form.SCCMCertMaintTask))
-        Assert.Empty(Commands())
+        Assert.Empty(Commands(Address))
     End Sub
 
     <Fact>
@@ -43,7 +39,7 @@ Public Class SccmActionsTests
         Assert.Empty(Click(form.Button173))
 
         Assert.Equal("Successful trigger to 'Repair SCCM Client'", form.Label1173.Text)
-        Assert.Equal({"WMIC /node:" & Address & " /namespace:\\root\ccm path sms_client CALL RepairClient"}, Commands())
+        Assert.Equal({"WMIC /node:" & Address & " /namespace:\\root\ccm path sms_client CALL RepairClient"}, Commands(Address))
     End Sub
 
     <Fact>
@@ -73,7 +69,7 @@ Public Class SccmActionsTests
         Assert.Empty(Click(form.SCCMREPAIRWMI))
 
         Assert.Equal("Successful WMI FIX on : " & Address, form.Label1175.Text)
-        Assert.Equal({"CMD /C RD /S /Q %windir%\system32\wbem\Repository"}, Commands())
+        Assert.Equal({"CMD /C RD /S /Q %windir%\system32\wbem\Repository"}, Commands(Address))
         Assert.Equal({"Running", "Running"}, states())
     End Sub
 End Class

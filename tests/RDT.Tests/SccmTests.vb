@@ -10,10 +10,6 @@ Public Class SccmTests
     Private Const Agent = "<namespace name=""root\ccm\SoftMgmtAgent""><CacheConfig><Location>C:\Windows\ccmcache</Location><Size type=""UInt32"">5120</Size></CacheConfig></namespace>" &
         "<namespace name=""root\cimv2""><Win32_Service><Name>CcmExec</Name><State>Running</State><StartMode>Auto</StartMode></Win32_Service></namespace>"
 
-    Private Shared Function Rows(grid As DataGridView) As String()
-        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToArray()
-    End Function
-
     ' The first cells of the rows shown in this colour.
     Private Shared Function Coloured(grid As DataGridView, colour As Drawing.Color) As String()
         Return grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.DefaultCellStyle.ForeColor = colour).Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
@@ -35,7 +31,7 @@ Public Class SccmTests
         Assert.Empty(Click(form.GETSCCM))
 
         Assert.Equal({"ABC20002|ABC00015|7-Zip|1500|1|Install|msiexec", "ABC20001|ABC00012|Office 2010|712000|3|Install|setup.exe",
-                      "ABC20003|ABC00020|Windows 7 Refresh|0|1|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|Refresh"}, Rows(form.DataGridView8))
+                      "ABC20003|ABC00020|Windows 7 Refresh|0|1|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|Refresh"}, Lines(form.DataGridView8))
         Assert.Equal({"ABC20003"}, Coloured(form.DataGridView8, Drawing.Color.Orange))
     End Sub
 
@@ -64,7 +60,7 @@ Public Class SccmTests
         Const History = "Mobile Client\Software Distribution\Execution History\System\ABC00012"" /f"
         Assert.Equal({"REG DELETE ""HKLM\SOFTWARE\Microsoft\SMS\" & History, "REG DELETE ""HKLM\SOFTWARE\Wow6432Node\Microsoft\SMS\" & History,
                       "WMIC /node:" & Address & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule ""ABC20001-ABC00012-6F6BCC28"" /NOINTERACTIVE"},
-                     Pc().Descendants("CommandLine").Select(Function(c) c.Value))
+                     Commands(Address))
     End Sub
 
     <Fact>
@@ -78,7 +74,7 @@ Public Class SccmTests
 
         Assert.Equal({"ABC00012|Install|" & CDate("2024-06-10 08:20").ToString() & "|Success|0|",
                       "ABC00015|Install|" & CDate("2024-06-05 10:30").ToString() & "|Success|0|",
-                      "ABC00020|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|" & CDate("2024-06-03 09:00").ToString() & "|Failure|0|"}, Rows(form.DataGridView9))
+                      "ABC00020|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|" & CDate("2024-06-03 09:00").ToString() & "|Failure|0|"}, Lines(form.DataGridView9))
         Assert.Equal({"ABC00020"}, Coloured(form.DataGridView9, Drawing.Color.Red))
     End Sub
 
@@ -88,7 +84,7 @@ Public Class SccmTests
 
         Assert.Empty(Click(form.GetSCCMTaskSequences))
 
-        Assert.Equal({"ABC20004|ABC00021|Windows 10 Upgrade|True", "ABC20003|ABC00020|Windows 7 Refresh|False"}, Rows(form.DataGridView11))
+        Assert.Equal({"ABC20004|ABC00021|Windows 10 Upgrade|True", "ABC20003|ABC00020|Windows 7 Refresh|False"}, Lines(form.DataGridView11))
         Assert.Equal({"ABC20004"}, Coloured(form.DataGridView11, Drawing.Color.Orange))
     End Sub
 
@@ -142,7 +138,7 @@ Public Class SccmTests
 
         Assert.Empty(Click(form.SCCMRunningJobs))
 
-        Assert.Equal({"ABC20002|ABC00015|Install|Running|Running", "ABC20001|ABC00012|Install|WaitingContent|NotRunning"}, Rows(form.DataGridViewSCCMRunning))
+        Assert.Equal({"ABC20002|ABC00015|Install|Running|Running", "ABC20001|ABC00012|Install|WaitingContent|NotRunning"}, Lines(form.DataGridViewSCCMRunning))
     End Sub
 
     <Fact>

@@ -25,6 +25,6 @@ Public Class SoftwareTests
         Assert.Empty(XDocument.Load("/" & Pc & "/pc.xml").Descendants("Win32_Process"))
 
         Click(form.MSIUNINSTALL, DialogResult.Yes)
-        Assert.Equal({Command}, XDocument.Load("/" & Pc & "/pc.xml").Descendants("CommandLine").Select(Function(c) c.Value))
+        Assert.Equal({Command}, Commands(Pc))
     End Sub
 End Class

@@ -10,7 +10,7 @@ Public Class UserAdvertsTests
 
         Assert.Empty(Click(form.AdvertisementsUser))
 
-        Assert.Equal({"LAB20002|LAB00002|Deploy|0|1|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|ann", "LAB20001|LAB00001|Viewer|10|2|Install|ann"}, Rows(form.DataGridView25))
+        Assert.Equal({"LAB20002|LAB00002|Deploy|0|1|* (TASK SEQUENCE/TASK SEQUENCE ACTION!)|ann", "LAB20001|LAB00001|Viewer|10|2|Install|ann"}, Lines(form.DataGridView25))
         Assert.Equal({Drawing.Color.Orange, Drawing.Color.Black}, form.DataGridView25.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.DefaultCellStyle.ForeColor))
     End Sub
 

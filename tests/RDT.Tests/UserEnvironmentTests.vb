@@ -22,10 +22,6 @@ Public MustInherit Class UserDirectoryTests
     Protected Shared Function LoggedOn(name As String) As String
         Return "<namespace name=""root\cimv2""><Win32_ComputerSystem><UserName>LAB\" & name & "</UserName></Win32_ComputerSystem><Win32_Process user=""" & name & """ domain=""LAB"" sid=""" & Sid & """><Name>explorer.exe</Name></Win32_Process></namespace>"
     End Function
-
-    Protected Shared Function Rows(grid As DataGridView) As String()
-        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToArray()
-    End Function
 End Class
 
 Public Class UserEnvironmentTests
@@ -40,9 +36,9 @@ Public Class UserEnvironmentTests
         Assert.Empty(Click(form.GetPrinters))
 
         Assert.Equal(Sid, GlobalVariables.SIDKEY)
-        Assert.Equal({"PC1|lab\ann|,,ps,P1"}, Rows(form.DataGridViewPrinters))
-        Assert.Equal({"lab\ann|H|\\fs\home"}, Rows(form.DataGridViewNetwork))
-        Assert.Equal({"lab\ann|Pay|sql.dll"}, Rows(form.DataGridViewODBC))
+        Assert.Equal({"PC1|lab\ann|,,ps,P1"}, Lines(form.DataGridViewPrinters))
+        Assert.Equal({"lab\ann|H|\\fs\home"}, Lines(form.DataGridViewNetwork))
+        Assert.Equal({"lab\ann|Pay|sql.dll"}, Lines(form.DataGridViewODBC))
         Assert.Equal({"\\ps\P1,winspool,Ne01:", "C:\tns", "00000809"}, {form.DefaultPrinter.Text, form.tnsadmin.Text, form.KeyboardLayout.Text})
     End Sub
 
@@ -84,7 +80,7 @@ Public Class UserEnvironmentTests
         Click(form.AdvertisementsUser)
 
         Assert.Equal("", GlobalVariables.SIDKEY)
-        Assert.Empty(Rows(form.DataGridViewPrinters).Concat(Rows(form.DataGridViewNetwork)).Concat(Rows(form.DataGridViewODBC)).Concat(Rows(form.DataGridView25)))
+        Assert.Empty(Lines(form.DataGridViewPrinters).Concat(Lines(form.DataGridViewNetwork)).Concat(Lines(form.DataGridViewODBC)).Concat(Lines(form.DataGridView25)))
         Assert.Equal("", form.tnsadmin.Text & form.KeyboardLayout.Text)
     End Sub
 End Class
