@@ -28,8 +28,8 @@ Partial Public Class Form5
                 BackgroundWorkerSpinner.RunWorkerAsync()
                 If (InStr(userdomainComboBox.Text, "\") <> 0) Then
                     ' Keeps only the part after the first backslash. For example, "DOMAIN\name"
-                    ' gives "name", and "A\b\c" gives "b". Text without a backslash never reaches
-                    ' here.
+                    ' gives "name", and "A\b\c" gives "b". Text without a backslash stops the
+                    ' spinner below and reads nothing.
                     GlobalVariables.LoggedOnUserNameOnly = userdomainComboBox.Text.Split("\")(1)
                     ' The SID is the first key segment under HKEY_USERS, so every path below
                     ' starts with it. If it is wrong, every read finds no key.
@@ -249,6 +249,9 @@ Partial Public Class Form5
                     MetroProgressBar.Hide()
                     PCNAME.Focus()
 
+                Else
+                    BackgroundWorkerSpinner.CancelAsync()
+                    MetroProgressBar.Hide()
                 End If
             End If
         End If

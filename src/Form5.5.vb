@@ -338,6 +338,7 @@ Partial Public Class Form5
             Exit Sub
         Else
             DataGridView1.Rows.Clear()
+            DataGridView6.Rows.Clear()
             GETADDREMOVE(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
             PCNAME.Focus()
         End If

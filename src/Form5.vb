@@ -427,7 +427,8 @@ Partial Public Class Form5
 
     ''' <summary>
     ''' Lists installed programs from both Uninstall views into DataGridView1, skipping entries
-    ''' whose names look like updates. It blocks the UI thread while the spinner runs.
+    ''' whose names look like updates. It blocks the UI thread while the spinner runs. MSI products
+    ''' (keys named by a product code) are listed in DataGridView6 too.
     ''' </summary>
     Private Sub GETADDREMOVE(ByVal txtusername As String, ByVal txtpassword As String, ByVal txtdomain As String, ByVal txtpcname As String)
 
@@ -538,6 +539,9 @@ Partial Public Class Form5
                             ' Argument order must match the grid's columns: name, version, install
                             ' date, Uninstall subkey name.
                             DataGridView1.Rows.Add(Displayname, Displayversion, instdate, product)
+                            ' A key named by a Windows Installer product code ({GUID}) is an MSI
+                            ' product, so its row is also listed for the MSI export.
+                            If Guid.TryParseExact(product, "B", Nothing) Then DataGridView6.Rows.Add(Displayname, Displayversion, instdate, product)
                         End If
                     End If
                 End If
@@ -596,6 +600,7 @@ Partial Public Class Form5
                     If patch = 0 Then
                         If patch1 = 0 Then
                             DataGridView1.Rows.Add(Displayname, Displayversion, instdate, product)
+                            If Guid.TryParseExact(product, "B", Nothing) Then DataGridView6.Rows.Add(Displayname, Displayversion, instdate, product)
                         End If
                     End If
                 End If

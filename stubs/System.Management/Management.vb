@@ -1,7 +1,7 @@
 ' Stand-in for System.Management (WMI on a remote Windows PC). A scope connects to the stand-in PC
 ' named in its path (\\<address>\<namespace>, see StandInPC.vb) and fails as Windows does; queries
 ' run over that namespace's instances; methods do their work on the PC's description (StdRegProv
-' EnumKey/GetStringValue, Win32_Process Create/GetOwner/GetOwnerSID, Win32_Service
+' EnumKey/EnumValues/GetStringValue/SetStringValue, Win32_Process Create/GetOwner/GetOwnerSID, Win32_Service
 ' StartService/StopService/ChangeStartMode/Delete, Win32_Volume Defrag) with Windows' return codes,
 ' and Put/Delete keep changes there. Only the members RDT's code calls.
 Namespace System.Management
@@ -244,6 +244,12 @@ Namespace System.Management
                     Dim value As String = Nothing
                     code = Host.GetStringValue(CLng(If(p("hDefKey"), &H80000002L)), p("sSubKeyName"), p("sValueName"), value)
                     r("sValue") = value
+                Case "stdregprov.enumvalues"
+                    Dim names As String() = Nothing, types As Integer() = Nothing
+                    code = Host.EnumValues(CLng(If(p("hDefKey"), &H80000002L)), p("sSubKeyName"), names, types)
+                    r("sNames") = names : r("Types") = types
+                Case "stdregprov.setstringvalue"
+                    code = Host.SetStringValue(CLng(If(p("hDefKey"), &H80000002L)), p("sSubKeyName"), p("sValueName"), p("sValue"))
                 Case "win32_process.create"
                     code = Create(CStr(p("CommandLine")), r)
                 Case "win32_process.getowner"

@@ -91,6 +91,31 @@ Namespace StandIn
             Return 0
         End Function
 
+        ''' <summary>StdRegProv EnumValues: 0 with the key's value names and their types (all 1, REG_SZ; Nothing when none), 2 when the key is missing.</summary>
+        Public Function EnumValues(hive As Long, key As String, ByRef names As String(), ByRef types As Integer()) As UInteger
+            Dim subkeys As String() = Nothing
+            names = Nothing : types = Nothing
+            If EnumKey(hive, key, subkeys) <> 0 Then Return 2
+            Dim found = Keys().Where(Function(k) Same(k.@path, KeyPath(hive, key))).Elements("value").Select(Function(v) v.@name).ToArray()
+            If found.Length > 0 Then names = found : types = found.Select(Function(n) 1).ToArray()
+            Return 0
+        End Function
+
+        ''' <summary>StdRegProv SetStringValue: sets the value, making it and its key where they are missing; 0.</summary>
+        Public Function SetStringValue(hive As Long, key As String, valueName As String, value As String) As UInteger
+            Dim path = KeyPath(hive, key)
+            Dim k = Keys().FirstOrDefault(Function(x) Same(x.@path, path))
+            If k Is Nothing Then
+                If Doc.Root.Element("registry") Is Nothing Then Doc.Root.Add(New XElement("registry"))
+                k = New XElement("key", New XAttribute("path", path))
+                Doc.Root.Element("registry").Add(k)
+            End If
+            Dim v = k.Elements("value").FirstOrDefault(Function(x) Same(x.@name, If(valueName, "")))
+            If v Is Nothing Then v = New XElement("value", New XAttribute("name", If(valueName, ""))) : k.Add(v)
+            v.Value = If(value, "")
+            Return 0
+        End Function
+
         ''' <summary>The local path of a file on the C: drive given by its Windows path, or Nothing.</summary>
         Friend Function FindFile(windowsPath As String) As String
             If Not windowsPath.StartsWith("C:\", StringComparison.OrdinalIgnoreCase) Then Return Nothing

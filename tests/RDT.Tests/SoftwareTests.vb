@@ -15,6 +15,19 @@ Public Class SoftwareTests
     End Sub
 
     <Fact>
+    Public Sub MsiExportHoldsOnlyProgramsKeyedByAProductCode()
+        Const Msi = "{23170F69-40C1-2702-1900-000001000000}"
+        Dim form = LookedUp(Pc, Uninstall.Replace("</registry>", "<key path=""HKLM\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & Msi & """><value name=""DisplayName"">7-Zip</value><value name=""DisplayVersion"">19.00</value></key></registry>"))
+        Click(form.GetSoftwareList)
+        ClearJournal()
+
+        Assert.Empty(Click(form.ExportSoftwareListMSI))
+
+        WaitFor(Function() Journal().FirstOrDefault())
+        Assert.Equal({"PC3", Pc, " ", "Name,Version,Install Date,Product Code", "7-Zip,19.00,," & Msi}, File.ReadAllLines("c:/windows/temp/export.csv"))
+    End Sub
+
+    <Fact>
     Public Sub UninstallRunsTheSelectedRowsCommandOnlyWhenConfirmed()
         Dim form = LookedUp(Pc, Uninstall, "Windows\System32\msiexec.exe")
         Click(form.GetSoftwareList)

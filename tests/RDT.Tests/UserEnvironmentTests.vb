@@ -73,6 +73,46 @@ Public Class UserEnvironmentTests
     End Sub
 
     <Fact>
+    Public Sub UserTypedWithoutDomainLeavesNoSpinnerRunning()
+        Dim form = LookedUp(Address, LoggedOn("ann") & Adverts)
+        Run(Sub() form.userdomainComboBox.Text = "ann")
+        Assert.Empty(Click(form.GetPrinters))
+        Assert.False(form.MetroProgressBar.Visible)
+
+        Run(Sub() form.userdomainComboBox.Text = "lab\ann")
+        Click(form.AdvertisementsUser)
+
+        Assert.Equal({"LAB20001|LAB00001|Viewer|10|2|Install|ann"}, Lines(form.DataGridView25))
+    End Sub
+
+    <Fact>
+    Public Sub RegistryEditorReadsAndWritesAKeyOfTheUsersHive()
+        Dim form = LookedUp(Address, LoggedOn("ann") & Hive & "<registry><key path=""HKU\" & Sid & "\Network""><value name=""Count"">1</value></key></registry>")
+        Click(form.RDTReadWriteRegistry)
+        Dim editor = Application.OpenForms.OfType(Of RemoteRegistry)().Single()
+        Dim listed = Function() editor.RegistryList.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToArray()
+        Run(Sub()
+                editor.RegistryBox1.SelectedIndex = 1
+                editor.KeyPathBox.Text = "Network"
+            End Sub)
+
+        Assert.Empty(Click(editor.ReadKey))
+        Assert.Equal({"H\", "Count|1"}, listed())
+
+        Run(Sub()
+                editor.ValueNameBox.Text = "Owner"
+                editor.ValueDataBox.Text = "ann"
+            End Sub)
+        Assert.Empty(Click(editor.WriteValue))
+        Assert.Equal({"H\", "Count|1", "Owner|ann"}, listed())
+        Assert.Equal("ann", XDocument.Load("/" & Address & "/pc.xml").Descendants("key").Single(Function(k) k.@path = "HKU\" & Sid & "\Network").Elements("value").Single(Function(v) v.@name = "Owner").Value)
+
+        Run(Sub() editor.KeyPathBox.Text = "Missing")
+        Assert.Equal({"The key HKEY_USERS\" & Sid & "\Missing does not exist."}, Click(editor.ReadKey))
+        Run(Sub() editor.Close())
+    End Sub
+
+    <Fact>
     Public Sub AccountTheDirectoryDoesNotHoldGetsNoSidAndNoUserData()
         Dim form = LookedUp(Address, LoggedOn("bob") & Hive & Adverts)
 
