@@ -39,12 +39,14 @@ Public Class RemoteRegistry
         Text = "Remote registry"
     End Sub
 
+    Private objRegistry As ManagementClass, hive As Long, key As String
+
     ''' <summary>
-    ''' StdRegProv on the PC looked up, connected as Form5's jobs connect, with the hive chosen in
-    ''' RegistryBox1 and the key path below it: the user's hive is HKEY_USERS with the SID before the
-    ''' path. Nothing when the connection fails; its message is shown.
+    ''' Connects to StdRegProv on the PC looked up, as Form5's jobs connect, and takes the hive chosen
+    ''' in RegistryBox1 and the key path below it: the user's hive is HKEY_USERS with the SID before
+    ''' the path. False when the connection fails; its message is shown.
     ''' </summary>
-    Private Function StdRegProv(ByRef hive As Long, ByRef key As String) As ManagementClass
+    Private Function Connected() As Boolean
         Dim options As New ConnectionOptions()
         options.Username = GlobalVariables.username
         options.Password = GlobalVariables.password
@@ -56,26 +58,32 @@ Public Class RemoteRegistry
             objWMIService.Connect()
         Catch ex As Exception
             MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            Return Nothing
+            Return False
         End Try
         hive = CLng("&H" & Hex(If(RegistryBox1.Text.StartsWith("HKEY_USERS"), Microsoft.Win32.RegistryHive.Users, Microsoft.Win32.RegistryHive.LocalMachine)))
         key = KeyPathBox.Text
         If RegistryBox1.Text.StartsWith("HKEY_USERS\") Then key = RegistryBox1.Text.Substring(11) & "\" & key
-        Dim objRegistry As New ManagementClass("StdRegProv")
+        objRegistry = New ManagementClass("StdRegProv")
         objRegistry.Scope = objWMIService
-        Return objRegistry
+        Return True
+    End Function
+
+    ''' <summary>Calls a StdRegProv method on the chosen key, with its other arguments as name, value pairs.</summary>
+    Private Function CallStdRegProv(method As String, ParamArray args As Object()) As ManagementBaseObject
+        Dim objParam = objRegistry.GetMethodParameters(method)
+        objParam.SetPropertyValue("hDefKey", hive)
+        objParam.SetPropertyValue("sSubKeyName", key)
+        For i = 0 To args.Length - 1 Step 2
+            objParam.SetPropertyValue(args(i), args(i + 1))
+        Next
+        Return objRegistry.InvokeMethod(method, objParam, Nothing)
     End Function
 
     ''' <summary>Lists the key's subkeys (their names end in "\") and its string values with their data.</summary>
     Private Sub ReadKey_Click(sender As Object, e As EventArgs) Handles ReadKey.Click
         RegistryList.Items.Clear()
-        Dim hive As Long, key As String = ""
-        Dim objRegistry = StdRegProv(hive, key)
-        If objRegistry Is Nothing Then Exit Sub
-        Dim objParam = objRegistry.GetMethodParameters("EnumKey")
-        objParam.SetPropertyValue("hDefKey", hive)
-        objParam.SetPropertyValue("sSubKeyName", key)
-        Dim result = objRegistry.InvokeMethod("EnumKey", objParam, Nothing)
+        If Not Connected() Then Exit Sub
+        Dim result = CallStdRegProv("EnumKey")
         If result("ReturnValue") <> 0 Then
             MessageBox.Show("The key " & RegistryBox1.Text & "\" & KeyPathBox.Text & " does not exist.", "Error")
             Exit Sub
@@ -83,34 +91,18 @@ Public Class RemoteRegistry
         For Each subkey As String In If(result("sNames"), New String() {})
             RegistryList.Items.Add(subkey & "\")
         Next
-        objParam = objRegistry.GetMethodParameters("EnumValues")
-        objParam.SetPropertyValue("hDefKey", hive)
-        objParam.SetPropertyValue("sSubKeyName", key)
-        result = objRegistry.InvokeMethod("EnumValues", objParam, Nothing)
+        result = CallStdRegProv("EnumValues")
         Dim names As String() = If(result("sNames"), New String() {})
         For i = 0 To names.Length - 1
             ' Type 1 is REG_SZ, the one type GetStringValue reads.
-            If result("Types")(i) = 1 Then
-                objParam = objRegistry.GetMethodParameters("GetStringValue")
-                objParam.SetPropertyValue("hDefKey", hive)
-                objParam.SetPropertyValue("sSubKeyName", key)
-                objParam.SetPropertyValue("sValueName", names(i))
-                RegistryList.Items.Add(New ListViewItem(New String() {names(i), objRegistry.InvokeMethod("GetStringValue", objParam, Nothing)("sValue")}))
-            End If
+            If result("Types")(i) = 1 Then RegistryList.Items.Add(New ListViewItem(New String() {names(i), CallStdRegProv("GetStringValue", "sValueName", names(i))("sValue")}))
         Next
     End Sub
 
     ''' <summary>Writes the value name and data as a string value of the key, then reads the key again.</summary>
     Private Sub WriteValue_Click(sender As Object, e As EventArgs) Handles WriteValue.Click
-        Dim hive As Long, key As String = ""
-        Dim objRegistry = StdRegProv(hive, key)
-        If objRegistry Is Nothing Then Exit Sub
-        Dim objParam = objRegistry.GetMethodParameters("SetStringValue")
-        objParam.SetPropertyValue("hDefKey", hive)
-        objParam.SetPropertyValue("sSubKeyName", key)
-        objParam.SetPropertyValue("sValueName", ValueNameBox.Text)
-        objParam.SetPropertyValue("sValue", ValueDataBox.Text)
-        Dim code = objRegistry.InvokeMethod("SetStringValue", objParam, Nothing)("ReturnValue")
+        If Not Connected() Then Exit Sub
+        Dim code = CallStdRegProv("SetStringValue", "sValueName", ValueNameBox.Text, "sValue", ValueDataBox.Text)("ReturnValue")
         If code <> 0 Then MessageBox.Show("Couldn't write the value: return code " & code, "Error")
         ReadKey_Click(sender, e)
     End Sub
