@@ -31,7 +31,7 @@ Partial Public Class Form5
             Dim sub2 As String = ""
             Dim updatename As String = ""
             Dim progid As String = ""
-            Dim runstart As DateTime
+            Dim runstart As Object
             Dim SOF As String = ""
             Dim codes As String = ""
             Dim reason As String = ""
@@ -91,7 +91,7 @@ Partial Public Class Form5
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
                             runstart = CDate(inParams("sValue"))
                             If runstart = Nothing Then
-                                runstart = ""
+                                runstart = Nothing
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
                             inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
@@ -173,7 +173,7 @@ Partial Public Class Form5
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
                             runstart = CDate(inParams("sValue"))
                             If runstart = Nothing Then
-                                runstart = ""
+                                runstart = Nothing
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
                             inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))

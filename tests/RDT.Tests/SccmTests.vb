@@ -79,6 +79,19 @@ Public Class SccmTests
     End Sub
 
     <Fact>
+    Public Sub ExecutionHistoryShowsARunWithoutAStartTimeAndTheRunsAfterItInBothViews()
+        Dim run = Function(view As String, subkey As String, start As String) "<key path=""HKLM\SOFTWARE\" & view & "Microsoft\SMS\Mobile Client\Software Distribution\Execution History\System\ABC00012\" & subkey & """>" &
+            "<value name=""_ProgramID"">Install</value>" & start & "<value name=""_State"">Success</value></key>"
+        Dim started = "<value name=""_RunStartTime"">2024-06-10 08:20:00</value>"
+        Dim form = LookedUp(Address, "<registry>" & run("", "{1}", "") & run("", "{2}", started) & run("Wow6432Node\", "{1}", "") & run("Wow6432Node\", "{2}", started) & "</registry>")
+
+        Assert.Empty(Click(form.GetSCCM2))
+
+        Dim dated = "ABC00012|Install|" & CDate("2024-06-10 08:20").ToString() & "|Success||"
+        Assert.Equal({"ABC00012|Install||Success||", "ABC00012|Install||Success||", dated, dated}, Lines(form.DataGridView9))
+    End Sub
+
+    <Fact>
     Public Sub TaskSequencesAreSortedByPackageWithPublishedOnesOrange()
         Dim form = LookedUp(Address, Policy)
 
