@@ -42,9 +42,10 @@ Partial Public Class Form5
                 End Try
             End If
             newsize = CacheChangeSize.Text
-            newsize = CDbl(newsize)
+            newsize = Val(newsize)
             ' The lowest size accepted is 5000 MB. For example, 4999 is refused before any change
-            ' is made.
+            ' is made, and so is an empty size or one not starting with a number, which Val reads
+            ' as 0.
             If newsize < 5000 Then
                 MessageBox.Show("You cannot set the cache size < 5000MB")
                 PCNAME.Focus()

@@ -115,6 +115,8 @@ Public Class SccmTests
         Dim form = LookedUp(Address, Agent)
         Run(Sub() form.CacheChangeSize.Text = "4999")
         Assert.Equal({"You cannot set the cache size < 5000MB"}, Click(form.ChangeCacheSizeButton))
+        Run(Sub() form.CacheChangeSize.Text = "")
+        Assert.Equal({"You cannot set the cache size < 5000MB"}, Click(form.ChangeCacheSizeButton))
         Assert.Equal("5120", Value("root\ccm\SoftMgmtAgent", "CacheConfig", "Size"))
 
         Run(Sub() form.CacheChangeSize.Text = "6000")
