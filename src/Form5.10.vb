@@ -261,13 +261,14 @@ Partial Public Class Form5
                 ' several arguments for Run.
                 wsh.run("""" & BSTRregkeynew & """")
             Catch ex As Exception
+                MsgBox(GlobalVariables.txtpcname & ": Can't open the App-V log. " & ex.Message)
             End Try
             PCNAME.Focus()
         End If
     End Sub
     ''' <summary>
     ''' Returns the client's LogFileName value from the remote registry. It gives Nothing or "" if
-    ''' neither key has the value, and an error message if the connection fails.
+    ''' neither key has the value, and throws the connection's error if the connection fails.
     ''' </summary>
     Public Function OpenAPPVlogfile(txtusername As String, txtpassword As String, txtdomain As String, txtpcname As String)
         ' This is the result when no registry read gives a value.
@@ -298,7 +299,7 @@ Partial Public Class Form5
             Try
                 objRegistry.Connect()
             Catch ex As Exception
-                Return "Error connecting to machine!"
+                Throw
             End Try
         End If
         Try
