@@ -178,6 +178,8 @@ Partial Public Class Form5
                     Catch ex As Exception
                         MessageBox.Show("Couldn't connect: " + ex.Message,
                                         "Error")
+                        BackgroundWorkerSpinner.CancelAsync()
+                        MetroProgressBar.Hide()
                         Return
                     End Try
 

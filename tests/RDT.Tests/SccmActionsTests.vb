@@ -33,6 +33,17 @@ Public Class SccmActionsTests
     End Sub
 
     <Fact>
+    Public Sub EndProcessThatCannotConnectStopsItsSpinner()
+        Dim form = LookedUp(Address, "<namespace name=""root\cimv2""><Win32_Process><Name>explorer.exe</Name><ProcessId type=""UInt32"">3012</ProcessId></Win32_Process></namespace>")
+        Click(form.cmdRefresh)
+        Run(Sub() form.lvwProcesses.Items(0).Selected = True)
+        LogIn(userPassword:="Other-Pass1")
+
+        Assert.Equal({"Couldn't connect: Access is denied."}, Click(form.endprocessbutton))
+        Assert.Equal({"Couldn't connect: Access is denied."}, Click(form.endprocessbutton))
+    End Sub
+
+    <Fact>
     Public Sub RepairClientIsStarted()
         Dim form = LookedUp(Address, "", Wmic)
 
