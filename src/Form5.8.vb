@@ -227,8 +227,8 @@ Partial Public Class Form5
 
             ' Reached after success or a caught launch failure. An exception here falls to the
             ' outer Catch.
-            inputArgs.Dispose()
-            objProcess.Dispose()
+            If inputArgs IsNot Nothing Then inputArgs.Dispose()
+            If objProcess IsNot Nothing Then objProcess.Dispose()
 
         Catch
             MessageBox.Show("Could not close process, " & Err.Description, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -480,8 +480,8 @@ Partial Public Class Form5
 
         End Try
 
-        inputArgs.Dispose()
-        objProcess.Dispose()
+        If inputArgs IsNot Nothing Then inputArgs.Dispose()
+        If objProcess IsNot Nothing Then objProcess.Dispose()
 
     End Sub
 
@@ -591,8 +591,8 @@ Partial Public Class Form5
 
         End Try
 
-        inputArgs.Dispose()
-        objProcess.Dispose()
+        If inputArgs IsNot Nothing Then inputArgs.Dispose()
+        If objProcess IsNot Nothing Then objProcess.Dispose()
 
     End Sub
 
@@ -703,8 +703,8 @@ Partial Public Class Form5
 
         End Try
 
-        inputArgs.Dispose()
-        objProcess.Dispose()
+        If inputArgs IsNot Nothing Then inputArgs.Dispose()
+        If objProcess IsNot Nothing Then objProcess.Dispose()
 
     End Sub
 
@@ -816,8 +816,8 @@ Partial Public Class Form5
 
         End Try
 
-        inputArgs.Dispose()
-        objProcess.Dispose()
+        If inputArgs IsNot Nothing Then inputArgs.Dispose()
+        If objProcess IsNot Nothing Then objProcess.Dispose()
 
     End Sub
 

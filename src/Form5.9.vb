@@ -374,8 +374,8 @@ Partial Public Class Form5
             MsgBox(txtpcname & ": " & "Can't create the process. " & ex.Message)
         End Try
 
-        objParamaters.Dispose()
-        objClass.Dispose()
+        If objParamaters IsNot Nothing Then objParamaters.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
 
     End Sub
 
@@ -477,8 +477,8 @@ Partial Public Class Form5
             MsgBox(txtpcname & ": " & "Can't create the process. " & ex.Message)
         End Try
 
-        objParamaters.Dispose()
-        objClass.Dispose()
+        If objParamaters IsNot Nothing Then objParamaters.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
 
     End Sub
 
@@ -579,8 +579,8 @@ Partial Public Class Form5
             MsgBox(txtpcname & ": " & "Can't create the process. " & ex.Message)
         End Try
 
-        objParamaters.Dispose()
-        objClass.Dispose()
+        If objParamaters IsNot Nothing Then objParamaters.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
     End Sub
 
     ''' <summary>
@@ -680,8 +680,8 @@ Partial Public Class Form5
             MsgBox(txtpcname & ": " & "Can't create the process. " & ex.Message)
         End Try
 
-        objParamaters.Dispose()
-        objClass.Dispose()
+        If objParamaters IsNot Nothing Then objParamaters.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
     End Sub
 
     ''' <summary>
@@ -783,8 +783,8 @@ Partial Public Class Form5
 
         End Try
 
-        objParamaters.Dispose()
-        objClass.Dispose()
+        If objParamaters IsNot Nothing Then objParamaters.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
 
     End Sub
 End Class
