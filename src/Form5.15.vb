@@ -99,8 +99,8 @@ Partial Public Class Form5
                 End Try
 
 
-                ProcessClassParameters.Dispose()
-                ProcessClass.Dispose()
+                If ProcessClassParameters IsNot Nothing Then ProcessClassParameters.Dispose()
+                If ProcessClass IsNot Nothing Then ProcessClass.Dispose()
 
                 ' The same history key is also removed under Wow6432Node, the 32-bit registry view
                 ' on 64-bit Windows. Quotes are stripped from the package ID so it cannot end the
@@ -154,8 +154,8 @@ Partial Public Class Form5
                     MsgBox(GlobalVariables.txtpcname & ": Can't create the process. " & ex.Message)
                 End Try
 
-                ProcessClassParameters.Dispose()
-                ProcessClass.Dispose()
+                If ProcessClassParameters IsNot Nothing Then ProcessClassParameters.Dispose()
+                If ProcessClass IsNot Nothing Then ProcessClass.Dispose()
 
                 ''*******************************************************************''
 
@@ -170,9 +170,8 @@ Partial Public Class Form5
 
                 Dim mRepeatRunBehavior As String
                 mRepeatRunBehavior = Nothing
-                ' Any failure while finding the schedule or changing the rerun behaviour is
-                ' silently ignored. The trigger and restore steps still run with whatever was
-                ' found.
+                ' A failure while finding the schedule or changing the rerun behaviour is
+                ' reported. The trigger and restore steps still run with whatever was found.
                 Try
                     Dim MachineLocalConnOptions As New ConnectionOptions
                     ' This namespace holds the machine policy the client has applied. Both the
@@ -221,7 +220,7 @@ Partial Public Class Form5
                         End If
                     Next
                 Catch ex As Exception
-
+                    MsgBox(GlobalVariables.txtpcname & ": Can't read the advert's schedule. " & ex.Message)
                 End Try
 
                 ''''Trigger the Advertisement
@@ -284,8 +283,8 @@ Partial Public Class Form5
 
                 End Try
 
-                ProcessClassParameters.Dispose()
-                ProcessClass.Dispose()
+                If ProcessClassParameters IsNot Nothing Then ProcessClassParameters.Dispose()
+                If ProcessClass IsNot Nothing Then ProcessClass.Dispose()
 
                 '** After Trigger set ADV_RepeatRunBehavior back to initial
                 Try
@@ -314,11 +313,12 @@ Partial Public Class Form5
                     Next
 
                 Catch ex As Exception
+                    MsgBox(GlobalVariables.txtpcname & ": Can't restore the advert's rerun behaviour. " & ex.Message)
                 End Try
                 '*******************************************************************''
 
-                ProcessClassParameters.Dispose()
-                ProcessClass.Dispose()
+                If ProcessClassParameters IsNot Nothing Then ProcessClassParameters.Dispose()
+                If ProcessClass IsNot Nothing Then ProcessClass.Dispose()
 
                 ' The progress bar is only stopped once the rerun behaviour has been restored.
                 BackgroundWorkerSpinner.CancelAsync()
