@@ -81,8 +81,8 @@ Partial Public Class Form5
                         MsgBox(GlobalVariables.txtpcname & ": Can't create the process. " & err.Message)
                     End Try
 
-                    inParamsAdvert.Dispose()
-                    processToGetAdvert.Dispose()
+                    If inParamsAdvert IsNot Nothing Then inParamsAdvert.Dispose()
+                    If processToGetAdvert IsNot Nothing Then processToGetAdvert.Dispose()
 
                     'Wow6432Node Entry: x64:
                     Dim AdvertCommandWow As String = "REG DELETE ""HKLM\SOFTWARE\Wow6432Node\Microsoft\SMS\Mobile Client\Software Distribution\Execution History\System\" & Replace(PkgIDUser.Text, """", "") & """ /f"
@@ -130,8 +130,8 @@ Partial Public Class Form5
                     Catch err As Exception
                         MsgBox(GlobalVariables.txtpcname & ": Can't create the process. " & err.Message)
                     End Try
-                    inParamsAdvert.Dispose()
-                    processToGetAdvert.Dispose()
+                    If inParamsAdvert IsNot Nothing Then inParamsAdvert.Dispose()
+                    If processToGetAdvert IsNot Nothing Then processToGetAdvert.Dispose()
 
                     'Now to check for a user schedule GUID and remove it:
                     MetroProgressBar.Show()
@@ -170,8 +170,8 @@ Partial Public Class Form5
                             Dim myScopeAdvert2 As ManagementScope
                             Dim options2 As New ConnectionOptions()
                             ' This connects to the per-user actualconfig namespace of the owner
-                            ' found above. The Connect below has no handler of its own, so its
-                            ' failure ends the whole search.
+                            ' found above. An owner without one (or whose SID was not read) is
+                            ' skipped, and the search goes on with the next owner.
                             Dim OptionsScope2 As String = "\\" & GlobalVariables.txtpcname & "\root\ccm\policy\" & objOwner & "\actualconfig"
                             options2.Username = GlobalVariables.username
                             options2.Password = GlobalVariables.password
@@ -180,7 +180,11 @@ Partial Public Class Form5
                             options2.Authentication = AuthenticationLevel.PacketPrivacy
                             myScopeAdvert2 = New ManagementScope(OptionsScope2, options2)
                             If Not myScopeAdvert2.IsConnected Then
-                                myScopeAdvert2.Connect()
+                                Try
+                                    myScopeAdvert2.Connect()
+                                Catch
+                                    Continue For
+                                End Try
                             End If
                             ' Deleting one of these schedules lets the advert be scheduled again
                             ' the next time user policy is retrieved and evaluated.
@@ -258,6 +262,8 @@ Partial Public Class Form5
                     Catch err As Exception
                         MsgBox(GlobalVariables.txtpcname & ": Can't create the process. " & err.Message)
                     End Try
+                    If inParamsAdvert IsNot Nothing Then inParamsAdvert.Dispose()
+                    If processToGetAdvert IsNot Nothing Then processToGetAdvert.Dispose()
                     ' This runs on the UI thread, so the form does not respond for these 5 seconds
                     ' before the retrieval trigger is launched.
                     Threading.Thread.Sleep(5000)
@@ -310,8 +316,8 @@ Partial Public Class Form5
                     Catch err As Exception
                         MsgBox(GlobalVariables.txtpcname & ": Can't create the process. " & err.Message)
                     End Try
-                    inParamsAdvert.Dispose()
-                    processToGetAdvert.Dispose()
+                    If inParamsAdvert IsNot Nothing Then inParamsAdvert.Dispose()
+                    If processToGetAdvert IsNot Nothing Then processToGetAdvert.Dispose()
 
                     BackgroundWorkerSpinner.CancelAsync()
                     MetroProgressBar.Hide()
@@ -400,7 +406,7 @@ Partial Public Class Form5
                         retValue = Convert.ToInt32((processToGet.InvokeMethod("Create", inParams, Nothing))("returnValue"))
                         Select Case retValue
                             Case 0
-                                MsgBox("Shutdown request accepted by remote PC!", Nothing, MessageBoxIcon.Error)
+                                MsgBox("Shutdown request accepted by remote PC!", MsgBoxStyle.Critical)
                             Case 2
                                 Throw (New ApplicationException("Access denied"))
                             Case 3
@@ -417,8 +423,8 @@ Partial Public Class Form5
                     Catch err As Exception
                         MsgBox(GlobalVariables.txtpcname & ": Can't create the shutdown process. " & err.Message)
                     End Try
-                    inParams.Dispose()
-                    processToGet.Dispose()
+                    If inParams IsNot Nothing Then inParams.Dispose()
+                    If processToGet IsNot Nothing Then processToGet.Dispose()
                 Catch
                     ' This outer handler catches failures outside the inner Try, such as those
                     ' raised while disposing the WMI objects.
