@@ -355,7 +355,7 @@ Partial Public Class Form5
                 FileScope = New ManagementScope(FileScopeDirectory, getInventory)
                 If Not FileScope.IsConnected Then
                     ' There is no inner Try here. A failed connect or query falls to the outer
-                    ' Catch, which swallows it and leaves the grid empty without a message.
+                    ' Catch, which reports it.
                     FileScope.Connect()
                 End If
 
@@ -400,6 +400,7 @@ Partial Public Class Form5
                 Next
 
             Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
             End Try
 
             BackgroundWorkerSpinner.CancelAsync()
