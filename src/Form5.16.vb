@@ -426,8 +426,7 @@ Partial Public Class Form5
                     If inParams IsNot Nothing Then inParams.Dispose()
                     If processToGet IsNot Nothing Then processToGet.Dispose()
                 Catch
-                    ' This outer handler catches failures outside the inner Try, such as those
-                    ' raised while disposing the WMI objects.
+                    ' This outer handler catches failures outside the inner Try.
                     MessageBox.Show("Could not create shutdown process, " & Err.Description, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 PCNAME.Focus()

@@ -91,6 +91,7 @@ Partial Public Class Form5
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
                             runstart = CDate(inParams("sValue"))
                             If runstart = Nothing Then
+                                ' No start time (CDate gave the default date): the date cell stays empty.
                                 runstart = Nothing
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
@@ -173,6 +174,7 @@ Partial Public Class Form5
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
                             runstart = CDate(inParams("sValue"))
                             If runstart = Nothing Then
+                                ' No start time (CDate gave the default date): the date cell stays empty.
                                 runstart = Nothing
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
