@@ -154,7 +154,13 @@ Partial Public Class Form5
             ' Mapping IPC$ with no local name creates a connection without a drive letter.
             ' Computer Management, started under the current user, then reaches the remote PC with
             ' these credentials.
-            net.MapNetworkDrive("", "\\" & txtpcname & "\ipc$", False, userName1, Password1)
+            Try
+                net.MapNetworkDrive("", "\\" & txtpcname & "\ipc$", False, userName1, Password1)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             PCNAME.Focus()
             Dim wsh
             wsh = CreateObject("Wscript.Shell")
@@ -162,14 +168,9 @@ Partial Public Class Form5
             dir = System.IO.Directory.GetCurrentDirectory()
             Try
                 ' Window style 1 shows the console normally. False means the call returns at once
-                ' without waiting for the console to close.
+                ' without waiting for the console to close, so the IPC$ connection is kept for it.
                 Dim runResult As String = wsh.run("c:\windows\system32\Compmgmt.msc /Computer:" & txtpcname, 1, False)
             Catch ex As Exception
-            End Try
-            Try
-                net.RemoveNetworkDrive("\\" & txtpcname & "\ipc$", True, False)
-            Catch ex As Exception
-                'ignore
             End Try
         End If
     End Sub

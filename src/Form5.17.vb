@@ -274,9 +274,14 @@ Partial Public Class Form5
         End Try
 
         ' An empty local name maps IPC$ without a drive letter. It only authenticates the session,
-        ' so the c$ path below opens with these credentials. Unlike the steps around it, a failure
-        ' here is not caught.
-        objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        ' so the c$ path below opens with these credentials.
+        Try
+            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Exit Sub
+        End Try
 
         PCNAME.Focus()
 
@@ -286,14 +291,8 @@ Partial Public Class Form5
 
             Dim _Shell = CreateObject("Wscript.Shell")
             ' Run opens a folder in Explorer and a .log file with its associated program. It
-            ' returns without waiting for them.
+            ' returns without waiting for them, so the session set up above is kept for them.
             _Shell.run(FilePath1)
-        Catch ex As Exception
-        End Try
-
-        Try
-            ' This removes the session set up above, whether or not the path opened.
-            objNet.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
         Catch ex As Exception
         End Try
     End Sub
@@ -319,7 +318,13 @@ Partial Public Class Form5
         Catch ex As Exception
         End Try
 
-        objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Try
+            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Exit Sub
+        End Try
 
         PCNAME.Focus()
 
@@ -329,11 +334,6 @@ Partial Public Class Form5
 
             Dim _Shell = CreateObject("Wscript.Shell")
             _Shell.run(FilePath1)
-        Catch ex As Exception
-        End Try
-
-        Try
-            objNet.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
         Catch ex As Exception
         End Try
 
@@ -360,7 +360,13 @@ Partial Public Class Form5
         Catch ex As Exception
         End Try
 
-        objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Try
+            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Exit Sub
+        End Try
 
         PCNAME.Focus()
 
@@ -370,11 +376,6 @@ Partial Public Class Form5
 
             Dim _Shell = CreateObject("Wscript.Shell")
             _Shell.run(FilePath)
-        Catch ex As Exception
-        End Try
-
-        Try
-            objNet.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
         Catch ex As Exception
         End Try
 
@@ -401,7 +402,13 @@ Partial Public Class Form5
         Catch ex As Exception
         End Try
 
-        objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Try
+            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Exit Sub
+        End Try
 
         PCNAME.Focus()
 
@@ -411,11 +418,6 @@ Partial Public Class Form5
 
             Dim _Shell = CreateObject("Wscript.Shell")
             _Shell.run(FilePath)
-        Catch ex As Exception
-        End Try
-
-        Try
-            objNet.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
         Catch ex As Exception
         End Try
 

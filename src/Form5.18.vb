@@ -30,7 +30,13 @@ Partial Public Class Form5
             Catch
             End Try
             'Connect
-            WSHNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, UserName, PassWord)
+            Try
+                WSHNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, UserName, PassWord)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             PCNAME.Focus()
             'Open images folder of tftproot
             Try
@@ -38,13 +44,8 @@ Partial Public Class Form5
                 tftrootImages = "\\" & GlobalVariables.txtpcname & "\c$\ProgramData\1E\PXELite\TftpRoot\Images"
                 Dim oShell = CreateObject("Wscript.Shell")
                 ' Opening the UNC path through the shell opens it in Explorer. It relies on the
-                ' IPC$ session made just above, and Run returns without waiting.
+                ' IPC$ session made just above, which is kept because Run returns without waiting.
                 oShell.Run(tftrootImages)
-            Catch ex As Exception
-            End Try
-            'Disconnect drive
-            Try
-                WSHNetwork.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
             Catch ex As Exception
             End Try
         End If

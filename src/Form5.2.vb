@@ -123,7 +123,13 @@ Partial Public Class Form5
             End Try
             ' An empty local name authenticates the session without assigning a drive letter, so
             ' the following C$ open runs under these credentials.
-            objNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, strNetPath, strPassword)
+            Try
+                objNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, strNetPath, strPassword)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             Try
                 Dim strFilePath As String = "\\" & GlobalVariables.txtpcname & "\C$"
 
@@ -132,18 +138,13 @@ Partial Public Class Form5
                 shellObj = shell.run(strFilePath)
                 Dim timeCount As Object = 0
                 Dim sec As Object = 1
-                ' This polls once per second, stopping after sec * 10 = 10 seconds at most.
+                ' Run returns the exit code, an Integer with no Status, so the check below throws
+                ' after the first second and the Catch ends the wait.
                 Do
                     Threading.Thread.Sleep(1000)
                     timeCount += 1
                 Loop Until shellObj.Status <> 0 Or timeCount > (sec * 10)
             Catch ex As Exception
-            End Try
-
-            ' The ipc$ session is dropped again once the share has been launched.
-            Try
-                objNetwork.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
-            Catch
             End Try
         End If
     End Sub

@@ -28,7 +28,13 @@ Partial Public Class Form5
         End Try
         ' An empty local name connects to the share without a drive letter. This only sets up an
         ' authenticated session to the PC.
-        WSH.MapNetworkDrive("", "\\" & txtpcname & "\ipc$", False, user, pass)
+        Try
+            WSH.MapNetworkDrive("", "\\" & txtpcname & "\ipc$", False, user, pass)
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Exit Sub
+        End Try
         PCNAME.Focus()
         Try
             Dim Shell As Object = CreateObject("Wscript.Shell")
@@ -76,18 +82,21 @@ Partial Public Class Form5
             WSH.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\admin$", True, False)
         Catch
         End Try
-        WSH.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, user, pass)
+        Try
+            WSH.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, user, pass)
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Exit Sub
+        End Try
         PCNAME.Focus()
         Try
-            Dim QRYRpceExec As String = "taskschd.msc /s"
+            Dim QRYRpceExec As String = "taskschd.msc /s /computer:" & GlobalVariables.txtpcname
             Dim Shell As Object = CreateObject("Wscript.Shell")
-            ' Run without the wait flag returns as soon as the console starts.
+            ' Run without the wait flag returns as soon as the console starts, so the IPC$
+            ' connection is kept for it.
             Shell.run(QRYRpceExec)
         Catch
-        End Try
-        Try
-            WSH.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
-        Catch ex As Exception
         End Try
     End Sub
 

@@ -563,9 +563,14 @@ Partial Public Class Form5
             Catch
 
             End Try
-            ' An empty local name connects without a drive letter. This call is outside any Try,
-            ' so a failure ends the handler with an exception.
-            P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            ' An empty local name connects without a drive letter.
+            Try
+                P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
 
             Try
                 Dim execcommand As String
@@ -574,14 +579,8 @@ Partial Public Class Form5
                 Dim objShell11 As Object
                 objShell11 = CreateObject("Wscript.Shell")
                 ' Run returns without waiting for the viewer to exit, so the IPC$ connection is
-                ' removed right after launch.
+                ' kept for it; the removal above drops it when an action maps it again.
                 objShell11.run(execcommand)
-
-            Catch ex As Exception
-
-            End Try
-            Try
-                P.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
 
             Catch ex As Exception
 
@@ -608,7 +607,13 @@ Partial Public Class Form5
             Catch
 
             End Try
-            P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            Try
+                P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
 
 
             Try
@@ -618,12 +623,6 @@ Partial Public Class Form5
                 Dim objShell11 As Object
                 objShell11 = CreateObject("Wscript.Shell")
                 objShell11.run(execcommand)
-
-            Catch ex As Exception
-
-            End Try
-            Try
-                P.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
 
             Catch ex As Exception
 

@@ -19,11 +19,18 @@ Public Class ConsolesTests
     <Fact>
     Public Sub ConsolesStartOnThePc()
         Dim form = LookedUp(Pc, "")
+        Dim mapping = {CObj(form.Eventlog), form.RDP, form.CompMgmt, form.TaskSched}
         For Each job In {(CObj(form.Eventlog), "Eventvwr \\" & Pc), (form.RDP, "mstsc /v:" & Pc), (form.CompMgmt, "Compmgmt.msc /Computer:" & Pc),
-                         (form.TaskSched, "taskschd.msc /s"), (form.NSlookup, "cmd.exe /k nslookup.exe " & Pc), (form.NLTEST, "cmd.exe /k nltest /server:PC1 /sc_query:LAB")}
+                         (form.TaskSched, "taskschd.msc /s /computer:" & Pc), (form.NSlookup, "cmd.exe /k nslookup.exe " & Pc), (form.NLTEST, "cmd.exe /k nltest /server:PC1 /sc_query:LAB")}
             ClearJournal()
             Assert.Empty(Click(job.Item1))
             Assert.Equal(job.Item2, Line())
+            ' The console keeps the IPC$ session it was started in.
+            If mapping.Contains(job.Item1) Then CreateObject("WScript.Network").RemoveNetworkDrive("\\" & Pc & "\ipc$", True, False)
+        Next
+        LogIn(userPassword:="wrong")
+        For Each button In mapping.Append(form.BrowseAppslogs)
+            Assert.Equal({"Couldn't connect: Access is denied."}, Click(button))
         Next
     End Sub
 
@@ -33,6 +40,7 @@ Public Class ConsolesTests
         ClearJournal()
         Assert.Empty(Click(form.BrowseAppslogs))
         Assert.Equal("xdg-open /" & Pc & "/C$", Line())
+        CreateObject("WScript.Network").RemoveNetworkDrive("\\" & Pc & "\ipc$", True, False)
     End Sub
 
     <Fact>

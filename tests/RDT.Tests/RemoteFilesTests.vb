@@ -32,6 +32,11 @@ Public Class RemoteFilesTests
         For i = 0 To 4
             Assert.Empty(Click(buttons(i)))
             Assert.Equal("xdg-open /" & Pc & "/c$/ProgramData/1E/" & paths(i).Replace("\", "/"), WaitFor(Function() Journal().ElementAtOrDefault(i)))
+            CreateObject("WScript.Network").RemoveNetworkDrive("\\" & Pc & "\ipc$", True, False)
+        Next
+        LogIn(userPassword:="wrong")
+        For Each button In buttons
+            Assert.Equal({"Couldn't connect: Access is denied."}, Click(button))
         Next
     End Sub
 End Class
