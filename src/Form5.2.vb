@@ -42,9 +42,8 @@ Partial Public Class Form5
                 Dim hotFixId As String = updates.GetPropertyValue("HotFixID").ToString
                 Dim installedOn As String = updates.GetPropertyValue("InstalledOn")
                 ' InstalledOn is split on "/" and read as month/day/year, so a value like M/D/YYYY
-                ' with M = 3 becomes "March / D / YYYY". With fewer than three parts, reading
-                ' dateParts(1) or dateParts(2) throws, and the outer Catch ends the loop, so no
-                ' further updates are listed.
+                ' with M = 3 becomes "March / D / YYYY". A value without three parts, such as an
+                ' empty one, is shown as it is.
                 Dim dateParts As Array = Split(installedOn, "/")
                 ' Only "1" to "12" without a leading zero are renamed; "03" stays as it is.
                 If dateParts(0) = "1" Then
@@ -83,7 +82,7 @@ Partial Public Class Form5
                 If dateParts(0) = "12" Then
                     dateParts(0) = "December"
                 End If
-                installedOn = dateParts(0).ToString + " / " + dateParts(1).ToString + " / " + dateParts(2).ToString
+                If UBound(dateParts) = 2 Then installedOn = dateParts(0).ToString + " / " + dateParts(1).ToString + " / " + dateParts(2).ToString
 
                 ' Entries whose HotFixID is "File 1" are left out of the grid.
                 If Not hotFixId = "File 1" Then

@@ -4,12 +4,12 @@ Public Class UpdatesTests
     <Fact>
     Public Sub WindowsUpdatesShowMonthNamesSortedAndLeaveOutFile1()
         Const Qfe = "<Win32_QuickFixEngineering><HotFixID>{0}</HotFixID><InstalledOn>{1}</InstalledOn><Description>Update</Description><Caption>kb/{0}</Caption></Win32_QuickFixEngineering>"
-        Dim form = LookedUp(Pc, "<namespace name=""root\cimv2"">" & String.Format(Qfe, "KB3", "3/18/2023") & String.Format(Qfe, "File 1", "1/2/2023") & String.Format(Qfe, "KB12", "12/1/2023") & "</namespace>")
+        Dim form = LookedUp(Pc, "<namespace name=""root\cimv2"">" & String.Format(Qfe, "KB1", "") & String.Format(Qfe, "KB3", "3/18/2023") & String.Format(Qfe, "File 1", "1/2/2023") & String.Format(Qfe, "KB12", "12/1/2023") & "</namespace>")
 
         Click(form.SecurityPatchesBUT)
 
         Assert.Equal("Displaying Windows Updates", form.UpdatesLabel.Text)
-        Assert.Equal({"KB12|December / 1 / 2023|Update|kb/KB12", "KB3|March / 18 / 2023|Update|kb/KB3"}, Lines(form.DataGridView10))
+        Assert.Equal({"KB12|December / 1 / 2023|Update|kb/KB12", "KB3|March / 18 / 2023|Update|kb/KB3", "KB1||Update|kb/KB1"}, Lines(form.DataGridView10))
     End Sub
 
     <Fact>
