@@ -75,9 +75,16 @@ Partial Public Class Form5
         ' against the given domain.
         connection.Authentication = AuthenticationLevel.PacketPrivacy
         scop = New System.Management.ManagementScope(managementpath, connection)
-        ' Connect sits outside the Try, so a connection failure throws straight to the caller and
-        ' skips the cleanup and spinner hiding below.
-        If Not scop.IsConnected Then scop.Connect()
+        ' A connection failure is shown, the spinner stopped, and the error passed on to the caller.
+        Try
+            If Not scop.IsConnected Then scop.Connect()
+        Catch ex As Exception
+            BackgroundWorkerSpinner.CancelAsync()
+            MetroProgressBar.Hide()
+            PCNAME.Focus()
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            Throw
+        End Try
         Try
             objClass = New System.Management.ManagementClass("StdRegProv")
             With objClass
@@ -124,8 +131,8 @@ Partial Public Class Form5
         End If
 
         scop = Nothing
-        objParams.Dispose()
-        objClass.Dispose()
+        If objParams IsNot Nothing Then objParams.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
         BackgroundWorkerSpinner.CancelAsync()
         MetroProgressBar.Hide()
         PCNAME.Focus()

@@ -31,6 +31,10 @@ Public Class AppVTests
             Assert.Equal({c(2)}, shown.Select(Function(f) f.GetType().Name))
             Run(Sub() shown.ForEach(Sub(f) f.Close()))
         Next
-        Assert.Equal({"No APPV Client detected!"}, Click(LookedUp(Pc, "").DetectAPPV))
+        Dim other = LookedUp(Pc, "")
+        LogIn(userPassword:="wrong")
+        Assert.Equal({"Couldn't connect: Access is denied."}, Click(other.DetectAPPV))
+        LogIn()
+        Assert.Equal({"No APPV Client detected!"}, Click(other.DetectAPPV))
     End Sub
 End Class
