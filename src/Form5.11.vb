@@ -194,8 +194,8 @@ Partial Public Class Form5
                 strPCName = "\\" & txtpcname & "\root\cimv2"
                 connection.Username = username
                 connection.Password = password
-                ' Each WMI call waits at most 30 seconds before failing. Failures land in the
-                ' empty Catch, leaving the list cleared.
+                ' Each WMI call waits at most 30 seconds before failing. Failures are shown and
+                ' leave the list cleared.
                 connection.Timeout = TimeSpan.FromSeconds(30)
                 connection.Authority = "NTLMDOMAIN:" + domain
                 ' PacketPrivacy encrypts the WMI traffic, including the returned data.
@@ -211,6 +211,7 @@ Partial Public Class Form5
                     Userlist.Items.Add(info.GetPropertyValue("Name"))
                 Next
             Catch err As Exception
+                MessageBox.Show("Couldn't connect: " & err.Message, "Error")
             End Try
             PCNAME.Focus()
         End If
@@ -246,6 +247,7 @@ Partial Public Class Form5
                 Userlist.Items.Add(info.GetPropertyValue("Name"))
             Next
         Catch err As Exception
+            MessageBox.Show("Couldn't connect: " & err.Message, "Error")
         End Try
         PCNAME.Focus()
 
@@ -317,8 +319,9 @@ Partial Public Class Form5
                 strProductNames0 = DirectCast(regProv.InvokeMethod("EnumKey", inputParams, Nothing).Properties("sNames").Value, String())
                 Try
                     For Each strProductName In strProductNames0
-                        ' A fresh StdRegProv is bound to the same scope for each product. The one
-                        ' disposed at the end is the last created.
+                        ' A fresh StdRegProv is bound to the same scope for each product, once the
+                        ' previous one is disposed.
+                        regProv.Dispose()
                         regProv = New Management.ManagementClass("stdRegProv")
                         regProv.Scope = scope
                         inputParams = regProv.GetMethodParameters("EnumKey")
@@ -415,8 +418,8 @@ Partial Public Class Form5
                 DataGridView10.Sort(DataGridView10.Columns(0), ComponentModel.ListSortDirection.Ascending)
             Catch ex As Exception
             End Try
-            inputParams.Dispose()
-            regProv.Dispose()
+            If inputParams IsNot Nothing Then inputParams.Dispose()
+            If regProv IsNot Nothing Then regProv.Dispose()
             BackgroundWorkerSpinner.CancelAsync()
             MetroProgressBar.Hide()
 

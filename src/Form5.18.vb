@@ -422,6 +422,8 @@ Partial Public Class Form5
                 ' One message box is shown per product. If the query returns no products, no
                 ' message appears at all; only the spinner is hidden.
                 For Each instance As ManagementObject In objSearcher.Get
+                    AvStatus = ""
+                    Updatestatus = ""
                     ' A product without a displayName makes ToString throw. That exception lands
                     ' in the outer Catch and is reported as a connection failure.
                     AvName = instance("displayName").ToString()
@@ -429,8 +431,7 @@ Partial Public Class Form5
                     ' Hex drops leading zeros, so these fixed Mid positions only line up when the
                     ' state has the expected width. For example, &H61000 gives "61000": "10" at
                     ' position 2 means enabled and "00" at position 4 means up-to-date. If neither
-                    ' branch matches, the status text from the previous product in the loop is
-                    ' kept.
+                    ' branch matches, the status text stays empty for this product.
                     If Mid(AvHex, 2, 2) = "10" Or Mid(AvHex, 2, 2) = "11" Then
                         AvStatus = "AntiVirus enabled"
                     ElseIf Mid(AvHex, 2, 2) = "00" Or Mid(AvHex, 2, 2) = "01" Then

@@ -467,9 +467,9 @@ Partial Public Class Form5
                         End Try
 
 
-                        ' Any result other than "1" shows "Reboot Needed". That includes the case
-                        ' where the connection above throws and PendingReboot stays Nothing.
-                        If PendingReboot <> "1" Then
+                        ' Any result other than "1" shows "Reboot Needed". When the connection above
+                        ' throws, PendingReboot stays Nothing and nothing is shown.
+                        If PendingReboot IsNot Nothing AndAlso PendingReboot <> "1" Then
                             Reboot.Text = "Reboot Needed"
                             Reboot.ForeColor = Color.Red
                         End If
@@ -478,8 +478,8 @@ Partial Public Class Form5
 
                     End Try
 
-                    inParams.Dispose()
-                    regProv.Dispose()
+                    If inParams IsNot Nothing Then inParams.Dispose()
+                    If regProv IsNot Nothing Then regProv.Dispose()
 
                     ' The green state is reached even when the host name, user or reboot reads
                     ' failed, because their errors are swallowed above.
@@ -490,8 +490,8 @@ Partial Public Class Form5
 
 
                 Catch exp As Exception
-                    ' Only the WMI setup or the Dispose calls reach here; the progress bar is
-                    ' reset but the state colours stay orange.
+                    ' Only the WMI setup reaches here; the progress bar is reset but the state
+                    ' colours stay orange.
                     ProgressBar2.Value = 0
                 End Try
 
