@@ -30,7 +30,13 @@ Partial Public Class Form5
             Catch
             End Try
             'Connect
-            WSHNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, UserName, PassWord)
+            Try
+                WSHNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, UserName, PassWord)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             PCNAME.Focus()
             'Open images folder of tftproot
             Try
@@ -38,13 +44,8 @@ Partial Public Class Form5
                 tftrootImages = "\\" & GlobalVariables.txtpcname & "\c$\ProgramData\1E\PXELite\TftpRoot\Images"
                 Dim oShell = CreateObject("Wscript.Shell")
                 ' Opening the UNC path through the shell opens it in Explorer. It relies on the
-                ' IPC$ session made just above, and Run returns without waiting.
+                ' IPC$ session made just above, which is kept because Run returns without waiting.
                 oShell.Run(tftrootImages)
-            Catch ex As Exception
-            End Try
-            'Disconnect drive
-            Try
-                WSHNetwork.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
             Catch ex As Exception
             End Try
         End If
@@ -74,9 +75,16 @@ Partial Public Class Form5
         ' against the given domain.
         connection.Authentication = AuthenticationLevel.PacketPrivacy
         scop = New System.Management.ManagementScope(managementpath, connection)
-        ' Connect sits outside the Try, so a connection failure throws straight to the caller and
-        ' skips the cleanup and spinner hiding below.
-        If Not scop.IsConnected Then scop.Connect()
+        ' A connection failure is shown, the spinner stopped, and the error passed on to the caller.
+        Try
+            If Not scop.IsConnected Then scop.Connect()
+        Catch ex As Exception
+            BackgroundWorkerSpinner.CancelAsync()
+            MetroProgressBar.Hide()
+            PCNAME.Focus()
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            Throw
+        End Try
         Try
             objClass = New System.Management.ManagementClass("StdRegProv")
             With objClass
@@ -123,8 +131,8 @@ Partial Public Class Form5
         End If
 
         scop = Nothing
-        objParams.Dispose()
-        objClass.Dispose()
+        If objParams IsNot Nothing Then objParams.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
         BackgroundWorkerSpinner.CancelAsync()
         MetroProgressBar.Hide()
         PCNAME.Focus()
@@ -414,6 +422,8 @@ Partial Public Class Form5
                 ' One message box is shown per product. If the query returns no products, no
                 ' message appears at all; only the spinner is hidden.
                 For Each instance As ManagementObject In objSearcher.Get
+                    AvStatus = ""
+                    Updatestatus = ""
                     ' A product without a displayName makes ToString throw. That exception lands
                     ' in the outer Catch and is reported as a connection failure.
                     AvName = instance("displayName").ToString()
@@ -421,8 +431,7 @@ Partial Public Class Form5
                     ' Hex drops leading zeros, so these fixed Mid positions only line up when the
                     ' state has the expected width. For example, &H61000 gives "61000": "10" at
                     ' position 2 means enabled and "00" at position 4 means up-to-date. If neither
-                    ' branch matches, the status text from the previous product in the loop is
-                    ' kept.
+                    ' branch matches, the status text stays empty for this product.
                     If Mid(AvHex, 2, 2) = "10" Or Mid(AvHex, 2, 2) = "11" Then
                         AvStatus = "AntiVirus enabled"
                     ElseIf Mid(AvHex, 2, 2) = "00" Or Mid(AvHex, 2, 2) = "01" Then

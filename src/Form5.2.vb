@@ -42,9 +42,8 @@ Partial Public Class Form5
                 Dim hotFixId As String = updates.GetPropertyValue("HotFixID").ToString
                 Dim installedOn As String = updates.GetPropertyValue("InstalledOn")
                 ' InstalledOn is split on "/" and read as month/day/year, so a value like M/D/YYYY
-                ' with M = 3 becomes "March / D / YYYY". With fewer than three parts, reading
-                ' dateParts(1) or dateParts(2) throws, and the outer Catch ends the loop, so no
-                ' further updates are listed.
+                ' with M = 3 becomes "March / D / YYYY". A value without three parts, such as an
+                ' empty one, is shown as it is.
                 Dim dateParts As Array = Split(installedOn, "/")
                 ' Only "1" to "12" without a leading zero are renamed; "03" stays as it is.
                 If dateParts(0) = "1" Then
@@ -83,7 +82,7 @@ Partial Public Class Form5
                 If dateParts(0) = "12" Then
                     dateParts(0) = "December"
                 End If
-                installedOn = dateParts(0).ToString + " / " + dateParts(1).ToString + " / " + dateParts(2).ToString
+                If UBound(dateParts) = 2 Then installedOn = dateParts(0).ToString + " / " + dateParts(1).ToString + " / " + dateParts(2).ToString
 
                 ' Entries whose HotFixID is "File 1" are left out of the grid.
                 If Not hotFixId = "File 1" Then
@@ -123,7 +122,13 @@ Partial Public Class Form5
             End Try
             ' An empty local name authenticates the session without assigning a drive letter, so
             ' the following C$ open runs under these credentials.
-            objNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, strNetPath, strPassword)
+            Try
+                objNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, strNetPath, strPassword)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             Try
                 Dim strFilePath As String = "\\" & GlobalVariables.txtpcname & "\C$"
 
@@ -132,18 +137,13 @@ Partial Public Class Form5
                 shellObj = shell.run(strFilePath)
                 Dim timeCount As Object = 0
                 Dim sec As Object = 1
-                ' This polls once per second, stopping after sec * 10 = 10 seconds at most.
+                ' Run returns the exit code, an Integer with no Status, so the check below throws
+                ' after the first second and the Catch ends the wait.
                 Do
                     Threading.Thread.Sleep(1000)
                     timeCount += 1
                 Loop Until shellObj.Status <> 0 Or timeCount > (sec * 10)
             Catch ex As Exception
-            End Try
-
-            ' The ipc$ session is dropped again once the share has been launched.
-            Try
-                objNetwork.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
-            Catch
             End Try
         End If
     End Sub

@@ -467,9 +467,9 @@ Partial Public Class Form5
                         End Try
 
 
-                        ' Any result other than "1" shows "Reboot Needed". That includes the case
-                        ' where the connection above throws and PendingReboot stays Nothing.
-                        If PendingReboot <> "1" Then
+                        ' Any result other than "1" shows "Reboot Needed". When the connection above
+                        ' throws, PendingReboot stays Nothing and nothing is shown.
+                        If PendingReboot IsNot Nothing AndAlso PendingReboot <> "1" Then
                             Reboot.Text = "Reboot Needed"
                             Reboot.ForeColor = Color.Red
                         End If
@@ -478,8 +478,8 @@ Partial Public Class Form5
 
                     End Try
 
-                    inParams.Dispose()
-                    regProv.Dispose()
+                    If inParams IsNot Nothing Then inParams.Dispose()
+                    If regProv IsNot Nothing Then regProv.Dispose()
 
                     ' The green state is reached even when the host name, user or reboot reads
                     ' failed, because their errors are swallowed above.
@@ -490,8 +490,8 @@ Partial Public Class Form5
 
 
                 Catch exp As Exception
-                    ' Only the WMI setup or the Dispose calls reach here; the progress bar is
-                    ' reset but the state colours stay orange.
+                    ' Only the WMI setup reaches here; the progress bar is reset but the state
+                    ' colours stay orange.
                     ProgressBar2.Value = 0
                 End Try
 
@@ -563,9 +563,14 @@ Partial Public Class Form5
             Catch
 
             End Try
-            ' An empty local name connects without a drive letter. This call is outside any Try,
-            ' so a failure ends the handler with an exception.
-            P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            ' An empty local name connects without a drive letter.
+            Try
+                P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
 
             Try
                 Dim execcommand As String
@@ -574,14 +579,8 @@ Partial Public Class Form5
                 Dim objShell11 As Object
                 objShell11 = CreateObject("Wscript.Shell")
                 ' Run returns without waiting for the viewer to exit, so the IPC$ connection is
-                ' removed right after launch.
+                ' kept for it; the removal above drops it when an action maps it again.
                 objShell11.run(execcommand)
-
-            Catch ex As Exception
-
-            End Try
-            Try
-                P.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
 
             Catch ex As Exception
 
@@ -608,7 +607,13 @@ Partial Public Class Form5
             Catch
 
             End Try
-            P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            Try
+                P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
 
 
             Try
@@ -618,12 +623,6 @@ Partial Public Class Form5
                 Dim objShell11 As Object
                 objShell11 = CreateObject("Wscript.Shell")
                 objShell11.run(execcommand)
-
-            Catch ex As Exception
-
-            End Try
-            Try
-                P.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\ipc$", True, False)
 
             Catch ex As Exception
 
