@@ -284,6 +284,10 @@ Partial Public Class Form5
         'Get the results
 
         Dim oObjectCollection As ManagementObjectCollection = oObjectSearcher.Get()
+        If Err.Number <> 0 Then
+            MessageBox.Show("Couldn't connect: " & Err.Description, "Error")
+            Exit Sub
+        End If
 
         Dim oItem As ManagementObject
         'ManagementObjectCollection.ManagementObjectEnumerator provides a 
@@ -375,7 +379,7 @@ Partial Public Class Form5
                 Next
 
             Catch ex As Exception
-
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
             End Try
             Me.BackgroundWorkerSpinner.CancelAsync()
             MetroProgressBar.Hide()
@@ -403,7 +407,7 @@ Partial Public Class Form5
                     myConnOpts.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
                     myConnOpts.Authentication = System.Management.AuthenticationLevel.PacketPrivacy
                     Dim msc As New ManagementScope(path, myConnOpts)
-                    Dim Query As String = "select * from Win32_GroupUser where GroupComponent = " & Chr(34) & "Win32_Group.Domain='" & Host.Text & "',Name='" & GROUPSVALUE2.Text & "'" & Chr(34)
+                    Dim Query As String = "select * from Win32_GroupUser where GroupComponent = " & Chr(34) & "Win32_Group.Domain='" & Host.Text.Replace("\", "\\").Replace("'", "\'") & "',Name='" & GROUPSVALUE2.Text.Replace("\", "\\").Replace("'", "\'") & "'" & Chr(34)
                     Dim objQuery As New SelectQuery(Query)
                     Dim objSearcher As New ManagementObjectSearcher(msc, objQuery)
                     Dim objItems As ManagementObject
@@ -413,7 +417,7 @@ Partial Public Class Form5
                     Next
 
                 Catch ex As Exception
-
+                    MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
                 End Try
                 Me.BackgroundWorkerSpinner.CancelAsync()
                 MetroProgressBar.Hide()
@@ -433,18 +437,26 @@ Partial Public Class Form5
             Me.BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
 
-            System.IO.Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            System.IO.Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+            Try
+                System.IO.Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                System.IO.Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
 
-            Dim objWriter As New System.IO.StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserCreate.vbs")
-            objWriter.WriteLine("On Error Resume Next")
-            objWriter.WriteLine("Set WshNetwork = CreateObject(" & Chr(34) & "WScript.Network" & Chr(34) & ")")
-            objWriter.WriteLine("strComputer = WshNetwork.ComputerName")
-            objWriter.WriteLine("Set objGroup = GetObject(" & Chr(34) & "WinNT://" & Chr(34) & " & strComputer & " & Chr(34) & Chr(34) & ")")
-            objWriter.WriteLine("Set objUser = objGroup.Create(" & Chr(34) & "user" & Chr(34) & "," & Chr(34) & Replace(GROUPSVALUE1.Text, Chr(34), Chr(34) & Chr(34)) & Chr(34) & ")")
-            objWriter.WriteLine("objUser.SetPassword(" & Chr(34) & "<INITIAL_PASSWORD>" & Chr(34) & ")")
-            objWriter.WriteLine("objUser.SetInfo()")
-            objWriter.Close()
+                Dim objWriter As New System.IO.StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserCreate.vbs")
+                objWriter.WriteLine("On Error Resume Next")
+                objWriter.WriteLine("Set WshNetwork = CreateObject(" & Chr(34) & "WScript.Network" & Chr(34) & ")")
+                objWriter.WriteLine("strComputer = WshNetwork.ComputerName")
+                objWriter.WriteLine("Set objGroup = GetObject(" & Chr(34) & "WinNT://" & Chr(34) & " & strComputer & " & Chr(34) & Chr(34) & ")")
+                objWriter.WriteLine("Set objUser = objGroup.Create(" & Chr(34) & "user" & Chr(34) & "," & Chr(34) & Replace(GROUPSVALUE1.Text, Chr(34), Chr(34) & Chr(34)) & Chr(34) & ")")
+                objWriter.WriteLine("objUser.SetPassword(" & Chr(34) & "<INITIAL_PASSWORD>" & Chr(34) & ")")
+                objWriter.WriteLine("objUser.SetInfo()")
+                objWriter.Close()
+            Catch ex As Exception
+                Me.BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             Dim wsh As Object
             Dim cmd As String
             wsh = CreateObject("Wscript.Shell")
@@ -453,6 +465,7 @@ Partial Public Class Form5
                 Dim resultx As String = wsh.run(cmd, 0, True)
                 Refreshuserslist()
             Catch ex As System.Exception
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
             Me.BackgroundWorkerSpinner.CancelAsync()
             MetroProgressBar.Hide()

@@ -28,27 +28,35 @@ Partial Public Class Form5
             ' Runs before any access to the remote c$ share below, and every file write depends on
             ' that share.
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            ' CreateDirectory does nothing if the folder already exists, so repeated clicks are
-            ' harmless here.
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserRemove.vbs")
-            ' The remote script carries on past any failed step and reports nothing back. The
-            ' refreshed list is the only sign of whether the change took effect.
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            ' The script looks up the computer name on the machine it runs on, so the WinNT paths
-            ' name the remote PC rather than this one.
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            ' Doubling each quote keeps the typed text inside the VBScript string literal. For
-            ' example, a"b becomes a""b. The ",group" and ",user" suffixes make the WinNT binding
-            ' match only an object of that class.
-            sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & ",group"")")
-            sw.WriteLine("Set objUser = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE1.Text, """", """""") & ",user"")")
-            sw.WriteLine("objGroup.Remove(objUser.ADsPath)")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                ' CreateDirectory does nothing if the folder already exists, so repeated clicks are
+                ' harmless here.
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserRemove.vbs")
+                ' The remote script carries on past any failed step and reports nothing back. The
+                ' refreshed list is the only sign of whether the change took effect.
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                ' The script looks up the computer name on the machine it runs on, so the WinNT paths
+                ' name the remote PC rather than this one.
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                ' Doubling each quote keeps the typed text inside the VBScript string literal. For
+                ' example, a"b becomes a""b. The ",group" and ",user" suffixes make the WinNT binding
+                ' match only an object of that class.
+                sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & ",group"")")
+                sw.WriteLine("Set objUser = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE1.Text, """", """""") & ",user"")")
+                sw.WriteLine("objGroup.Remove(objUser.ADsPath)")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Remove the user from the group 
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -61,13 +69,12 @@ Partial Public Class Form5
                 ' Window style 0 runs the process hidden. True makes Run wait until remcom exits,
                 ' so the refresh below sees the finished change.
                 strBathComm = objMachineID.run(strMachineID, 0, True)
-                ' Only reached when Run does not throw. If it throws, the exception is swallowed
-                ' and the list stays as it was.
+                ' Only reached when Run does not throw. If it throws, the failure is shown and
+                ' the list stays as it was.
                 refreshusers()
 
             Catch ex As Exception
-
-
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
 
 
@@ -87,22 +94,30 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\DomainLocalAdd.vbs")
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            ' This path has no class suffix, so GetObject binds whatever object carries that name
-            ' on the local machine.
-            sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & """)")
-            ' The member is looked up in the domain rather than on the PC. The domain name is
-            ' quote-doubled the same way as the other names.
-            sw.WriteLine("Set objUser = GetObject(""WinNT://" & Replace(GlobalVariables.domain, """", """""") & "/" & Replace(GROUPSVALUE1.Text, """", """""") & """)")
-            sw.WriteLine("objGroup.Add(objUser.ADsPath)")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\DomainLocalAdd.vbs")
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                ' This path has no class suffix, so GetObject binds whatever object carries that name
+                ' on the local machine.
+                sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & """)")
+                ' The member is looked up in the domain rather than on the PC. The domain name is
+                ' quote-doubled the same way as the other names.
+                sw.WriteLine("Set objUser = GetObject(""WinNT://" & Replace(GlobalVariables.domain, """", """""") & "/" & Replace(GROUPSVALUE1.Text, """", """""") & """)")
+                sw.WriteLine("objGroup.Add(objUser.ADsPath)")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Add the user to the group 
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -114,8 +129,7 @@ Partial Public Class Form5
                 refreshusers()
 
             Catch ex As Exception
-
-
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
 
             BackgroundWorkerSpinner.CancelAsync()
@@ -133,18 +147,26 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\DomainLocalRemove.vbs")
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & """)")
-            sw.WriteLine("Set objUser = GetObject(""WinNT://" & Replace(GlobalVariables.domain, """", """""") & "/" & Replace(GROUPSVALUE1.Text, """", """""") & """)")
-            sw.WriteLine("objGroup.Remove(objUser.ADsPath)")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\DomainLocalRemove.vbs")
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & """)")
+                sw.WriteLine("Set objUser = GetObject(""WinNT://" & Replace(GlobalVariables.domain, """", """""") & "/" & Replace(GROUPSVALUE1.Text, """", """""") & """)")
+                sw.WriteLine("objGroup.Remove(objUser.ADsPath)")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Remove the user from the group 
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -156,8 +178,7 @@ Partial Public Class Form5
                 refreshusers()
 
             Catch ex As Exception
-
-
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
 
             BackgroundWorkerSpinner.CancelAsync()
@@ -175,18 +196,26 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserAdd.vbs")
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & ",group"")")
-            sw.WriteLine("Set objUser = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE1.Text, """", """""") & ",user"")")
-            sw.WriteLine("objGroup.Add(objUser.ADsPath)")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserAdd.vbs")
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE2.Text, """", """""") & ",group"")")
+                sw.WriteLine("Set objUser = GetObject(""WinNT://"" & strComputer & ""/" & Replace(GROUPSVALUE1.Text, """", """""") & ",user"")")
+                sw.WriteLine("objGroup.Add(objUser.ADsPath)")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Add the user to the group 
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -198,8 +227,7 @@ Partial Public Class Form5
                 refreshusers()
 
             Catch ex As Exception
-
-
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
 
             BackgroundWorkerSpinner.CancelAsync()
@@ -217,18 +245,26 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserRemove.vbs")
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            sw.WriteLine("Set objComputer = GetObject(""WinNT://"" & strComputer & """")")
-            ' Deletes the account from the machine itself, not just from a group.
-            sw.WriteLine("objComputer.Delete ""user"",""" & Replace(GROUPSVALUE1.Text, """", """""") & """")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalUserRemove.vbs")
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                sw.WriteLine("Set objComputer = GetObject(""WinNT://"" & strComputer & """")")
+                ' Deletes the account from the machine itself, not just from a group.
+                sw.WriteLine("objComputer.Delete ""user"",""" & Replace(GROUPSVALUE1.Text, """", """""") & """")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Delete the user
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -242,8 +278,7 @@ Partial Public Class Form5
                 Refreshuserslist()
 
             Catch ex As Exception
-
-
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
 
             BackgroundWorkerSpinner.CancelAsync()
@@ -261,20 +296,28 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalGroupCreate.vbs")
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & """")")
-            ' Create returns an object that is not yet saved. Nothing exists on the machine until
-            ' SetInfo runs on the next line.
-            sw.WriteLine("Set objUser = objGroup.Create(""group"",""" & Replace(GROUPSVALUE1.Text, """", """""") & """)")
-            sw.WriteLine("objUser.SetInfo()")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalGroupCreate.vbs")
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                sw.WriteLine("Set objGroup = GetObject(""WinNT://"" & strComputer & """")")
+                ' Create returns an object that is not yet saved. Nothing exists on the machine until
+                ' SetInfo runs on the next line.
+                sw.WriteLine("Set objUser = objGroup.Create(""group"",""" & Replace(GROUPSVALUE1.Text, """", """""") & """)")
+                sw.WriteLine("objUser.SetInfo()")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Create the group
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -283,14 +326,12 @@ Partial Public Class Form5
             strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalGroupCreate.vbs" + """"
             Try
                 strBathComm = objMachineID.run(strMachineID, 0, True)
-                ' refreshgroups checks GROUPSVALUE2, while this group's name comes from
-                ' GROUPSVALUE1. The list reloads only when GROUPSVALUE2 is also filled.
+                ' The new group, named in GROUPSVALUE1, shows in the reloaded list.
                 refreshgroups()
 
 
             Catch ex As Exception
-
-
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
 
             BackgroundWorkerSpinner.CancelAsync()
@@ -307,19 +348,27 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             MapDrive(GlobalVariables.username, GlobalVariables.password, GlobalVariables.domain, GlobalVariables.txtpcname)
-            'Create RDT Folder
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
-            Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
-            'Write script file
-            Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalGroupRemove.vbs")
-            sw.WriteLine("On Error Resume Next")
-            sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
-            sw.WriteLine("strComputer = WshNetwork.ComputerName")
-            sw.WriteLine("Set objComputer = GetObject(""WinNT://"" & strComputer & """")")
-            ' Removes the group named in GROUPSVALUE2 from the machine, along with its
-            ' memberships.
-            sw.WriteLine("objComputer.Delete ""group"",""" & Replace(GROUPSVALUE2.Text, """", """""") & """")
-            sw.Close()
+            Try
+                'Create RDT Folder
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT")
+                Directory.CreateDirectory("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT")
+                'Write script file
+                Dim sw As StreamWriter = New StreamWriter("\\" & GlobalVariables.txtpcname & "\c$\Program Files\RDT\RDT\LocalGroupRemove.vbs")
+                sw.WriteLine("On Error Resume Next")
+                sw.WriteLine("Set WshNetwork = CreateObject(""WScript.Network"")")
+                sw.WriteLine("strComputer = WshNetwork.ComputerName")
+                sw.WriteLine("Set objComputer = GetObject(""WinNT://"" & strComputer & """")")
+                ' Removes the group named in GROUPSVALUE2 from the machine, along with its
+                ' memberships.
+                sw.WriteLine("objComputer.Delete ""group"",""" & Replace(GROUPSVALUE2.Text, """", """""") & """")
+                sw.Close()
+            Catch ex As Exception
+                BackgroundWorkerSpinner.CancelAsync()
+                MetroProgressBar.Hide()
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+                PCNAME.Focus()
+                Exit Sub
+            End Try
             'Delete the group
             Dim strMachineID As String
             Dim objMachineID As Object
@@ -330,6 +379,7 @@ Partial Public Class Form5
                 strBathComm = objMachineID.run(strMachineID, 0, True)
                 refreshgroups()
             Catch ex As Exception
+                MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
             End Try
             BackgroundWorkerSpinner.CancelAsync()
             MetroProgressBar.Hide()
@@ -409,7 +459,7 @@ Partial Public Class Form5
                 options)
                 ' query the members of the group
                 strQry =
-                "select * from Win32_GroupUser where GroupComponent = ""Win32_Group.Domain='" & Host.Text & "',Name='" & GROUPSVALUE2.Text & "'"""
+                "select * from Win32_GroupUser where GroupComponent = ""Win32_Group.Domain='" & Host.Text.Replace("\", "\\").Replace("'", "\'") & "',Name='" & GROUPSVALUE2.Text.Replace("\", "\\").Replace("'", "\'") & "'"""
                 ' GroupComponent is a reference path to the group. For example, Host "PC01" and
                 ' group "Administrators" give Win32_Group.Domain='PC01',Name='Administrators'.
                 Dim query As New SelectQuery(strQry)
@@ -426,7 +476,7 @@ Partial Public Class Form5
                 Next
 
             Catch ex As Exception
-                'No Group Comes back - nothing to worry about this
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
             End Try
 
             PCNAME.Focus()
@@ -435,9 +485,8 @@ Partial Public Class Form5
     End Sub
 
     Private Sub refreshgroups()
-        ' Reloading the group list also needs a name in GROUPSVALUE2. If it is empty, the old list
-        ' stays.
-        If GROUPSVALUE2.Text = "" Then
+        ' The group list is read from the PC itself, whatever GROUPSVALUE2 holds.
+        If GlobalVariables.txtpcname = "" Then
             PCNAME.Focus()
             Exit Sub
         Else
@@ -472,7 +521,7 @@ Partial Public Class Form5
                 Next
 
             Catch ex As Exception
-                'No Group Comes back - nothing to worry about this
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
             End Try
 
             PCNAME.Focus()
@@ -546,8 +595,8 @@ Partial Public Class Form5
             ' Report any error while executing the agent
             MsgBox(GlobalVariables.txtpcname & ": Can't create the process. " & ex.Message)
         End Try
-        mob.Dispose()
-        process.Dispose()
+        If mob IsNot Nothing Then mob.Dispose()
+        If process IsNot Nothing Then process.Dispose()
     End Sub
 
 End Class

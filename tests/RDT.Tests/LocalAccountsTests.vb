@@ -31,4 +31,14 @@ Public Class LocalAccountsTests
         Assert.Equal({"guest"}, form.Userlist.Items.Cast(Of Object)().Select(Function(x) x.ToString()))
         Assert.Equal({"Users"}, form.groupview1.Items.Cast(Of Object)().Select(Function(x) x.ToString()))
     End Sub
+
+    <Fact>
+    Public Sub EachJobShowsAScriptItCannotWriteAndStopsItsSpinner()
+        ' A file named RDT sits where the jobs make their folder on C$.
+        Dim form = LookedUp(Pc, "", "Program Files\RDT")
+        For i = 0 To Scripts.GetLength(0) - 1
+            Dim shown = Click(GetType(Form5).GetProperty(Scripts(i, 0), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form))
+            Assert.StartsWith("Couldn't connect: ", Assert.Single(shown))
+        Next
+    End Sub
 End Class
