@@ -302,14 +302,18 @@ Partial Public Class Form5
             objEnumerationOptions.Timeout = New TimeSpan(0, 0, 10)
 
             Dim objObjectSearcher As New ManagementObjectSearcher(objManagementScope, objObjectQuery, objEnumerationOptions)
-            For Each objObjectCollectionWmi As ManagementObject In objObjectSearcher.Get
-                GetDisplayName = objObjectCollectionWmi("DisplayName")
-                GetName = objObjectCollectionWmi("Name")
-                GetState = objObjectCollectionWmi("State")
-                GetStartModa = objObjectCollectionWmi("StartMode")
-                ' The column order matters: Name must stay first for the cell click handler.
-                DataGridView7.Rows.Add(GetName, GetDisplayName, GetState, GetStartModa)
-            Next
+            Try
+                For Each objObjectCollectionWmi As ManagementObject In objObjectSearcher.Get
+                    GetDisplayName = objObjectCollectionWmi("DisplayName")
+                    GetName = objObjectCollectionWmi("Name")
+                    GetState = objObjectCollectionWmi("State")
+                    GetStartModa = objObjectCollectionWmi("StartMode")
+                    ' The column order matters: Name must stay first for the cell click handler.
+                    DataGridView7.Rows.Add(GetName, GetDisplayName, GetState, GetStartModa)
+                Next
+            Catch ex As Exception
+                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            End Try
             PCNAME.Focus()
         End If
     End Sub
