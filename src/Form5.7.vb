@@ -101,8 +101,8 @@ Partial Public Class Form5
                 PCNAME.Focus()
                 Exit Sub
             End If
-            inputArgs.Dispose()
-            _processClass.Dispose()
+            If inputArgs IsNot Nothing Then inputArgs.Dispose()
+            If _processClass IsNot Nothing Then _processClass.Dispose()
         End If
     End Sub
 #End Region
@@ -400,8 +400,8 @@ Partial Public Class Form5
                 MsgBox(txtpcname & ": Can't create the process. " & e1.Message)
             End Try
 
-            inputArgs.Dispose()
-            _processClass.Dispose()
+            If inputArgs IsNot Nothing Then inputArgs.Dispose()
+            If _processClass IsNot Nothing Then _processClass.Dispose()
             PCNAME.Focus()
 
         End If
@@ -472,8 +472,8 @@ Partial Public Class Form5
             Catch e1 As Exception
                 MsgBox(txtpcname & ": Can't create the process. " & e1.Message)
             End Try
-            inputArgs.Dispose()
-            _processClass.Dispose()
+            If inputArgs IsNot Nothing Then inputArgs.Dispose()
+            If _processClass IsNot Nothing Then _processClass.Dispose()
             PCNAME.Focus()
         End If
 

@@ -56,7 +56,7 @@ Partial Public Class Form5
         Dim SystemType As String = Nothing
         Dim TotalMem As String = Nothing
         Dim LoggedOnUser As String = Nothing
-        Dim InstalledDate As DateTime = Nothing
+        Dim InstalledDate As DateTime? = Nothing
         Dim SysArch As String = Nothing
         Dim inflang As String = Nothing
 
@@ -311,8 +311,7 @@ Partial Public Class Form5
             DataGridViewDetails.Rows.Add("OS Language", inflang)
             DataGridViewDetails.Rows.Add("TotalPhysicalMemory", TotalMem)
             DataGridViewDetails.Rows.Add("Manufacturer", Manufacturer)
-            ' If the OS query fails, InstalledDate keeps DateTime's default (year 1), and that
-            ' value is what appears here.
+            ' If the OS query fails, InstalledDate stays Nothing and the row is blank.
             DataGridViewDetails.Rows.Add("Install Date", InstalledDate)
             DataGridViewDetails.Rows.Add("", "")
 
@@ -620,8 +619,8 @@ Partial Public Class Form5
         End Try
 
         ' Only the last output object and class instance are disposed here.
-        objParam.Dispose()
-        objClass.Dispose()
+        If objParam IsNot Nothing Then objParam.Dispose()
+        If objClass IsNot Nothing Then objClass.Dispose()
 
         Me.BackgroundWorkerSpinner.CancelAsync()
         Me.MetroProgressBar.Hide()
