@@ -120,7 +120,7 @@ Partial Public Class Form5
 
                         End Try
                     Catch ex As Exception
-
+                        MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
                     End Try
                     Try
 
@@ -168,7 +168,7 @@ Partial Public Class Form5
 
                         End Try
                     Catch ex As Exception
-
+                        MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
                     End Try
                     'GET NETWORK DRIVES END
 
@@ -204,7 +204,7 @@ Partial Public Class Form5
 
                         End Try
                     Catch ex As Exception
-
+                        MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
                     End Try
                     'GET ODBC Settings END
 
@@ -370,7 +370,8 @@ Partial Public Class Form5
                             End If
                         End If
                     Next
-                Catch
+                Catch ex As Exception
+                    MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
                 End Try
             Catch ex As Exception
                 BackgroundWorkerSpinner.CancelAsync()
