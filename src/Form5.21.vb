@@ -200,7 +200,7 @@ Partial Public Class Form5
                     objWmiScope.Connect()
                 Catch ex As Exception
                     PCNAME.Focus()
-                    ' A failed connection leaves without any message.
+                    MessageBox.Show("Couldn't connect: " + ex.Message, "Error")
                     Exit Sub
                 End Try
             End If
@@ -277,31 +277,38 @@ Partial Public Class Form5
 
 
         ' All four exports write the same fixed file, so each one overwrites the previous export.
-        Using writer As New System.IO.StreamWriter("c:\windows\temp\export.csv")
-            ' The file starts with the machine name, the PC name and a blank line before the data.
-            writer.WriteLine(GlobalVariables.MachineName)
-            writer.WriteLine(GlobalVariables.txtpcname)
-            writer.WriteLine(" ")
-            Try
-                For Each RowItem As DataGridViewRow In DataGridViewDetails.Rows
-                    ' The grid's placeholder row for new entries is left out.
-                    If Not RowItem.IsNewRow Then
-                        Dim line As String = String.Empty
-                        For i As Integer = 0 To RowItem.Cells.Count - 1
-                            ' Cell values are joined without quoting; an empty cell adds an empty
-                            ' field.
-                            line &= RowItem.Cells(i).Value & ","
+        Try
+            Using writer As New System.IO.StreamWriter("c:\windows\temp\export.csv")
+                ' The file starts with the machine name, the PC name and a blank line before the data.
+                writer.WriteLine(GlobalVariables.MachineName)
+                writer.WriteLine(GlobalVariables.txtpcname)
+                writer.WriteLine(" ")
+                Try
+                    For Each RowItem As DataGridViewRow In DataGridViewDetails.Rows
+                        ' The grid's placeholder row for new entries is left out.
+                        If Not RowItem.IsNewRow Then
+                            Dim line As String = String.Empty
+                            For i As Integer = 0 To RowItem.Cells.Count - 1
+                                ' An empty cell adds an empty field; a value with a comma, a quote or
+                                ' a line break is quoted (see CsvField).
+                                line &= CsvField(RowItem.Cells(i).Value) & ","
 
-                        Next
-                        ' This drops the trailing comma. A row with no cells would make Remove
-                        ' throw, ending the export at that row.
-                        writer.WriteLine(line.Remove(line.Length - 1, 1))
-                    End If
-                Next
-                writer.Flush()
-            Catch ex As Exception
-            End Try
-        End Using
+                            Next
+                            ' This drops the trailing comma. A row with no cells would make Remove
+                            ' throw, and the export is then reported as failed and not opened.
+                            writer.WriteLine(line.Remove(line.Length - 1, 1))
+                        End If
+                    Next
+                    writer.Flush()
+                Catch ex As Exception
+                    MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+                    Exit Sub
+                End Try
+            End Using
+        Catch ex As Exception
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
+        End Try
         Try
             ' The file opens in whatever program is associated with .csv; a failure is ignored.
             CreateObject("Wscript.Shell").run("c:\windows\temp\export.csv")
@@ -330,7 +337,7 @@ Partial Public Class Form5
                     If Not RowItem.IsNewRow Then
                         Dim line As String = String.Empty
                         For i As Integer = 0 To RowItem.Cells.Count - 1
-                            line &= RowItem.Cells(i).Value & ","
+                            line &= CsvField(RowItem.Cells(i).Value) & ","
 
                         Next
                         writer.WriteLine(line.Remove(line.Length - 1, 1))
@@ -351,7 +358,7 @@ Partial Public Class Form5
                     If Not RowItem.IsNewRow Then
                         Dim line As String = String.Empty
                         For i As Integer = 0 To RowItem.Cells.Count - 1
-                            line &= RowItem.Cells(i).Value & ","
+                            line &= CsvField(RowItem.Cells(i).Value) & ","
 
                         Next
                         writer.WriteLine(line.Remove(line.Length - 1, 1))
@@ -360,6 +367,8 @@ Partial Public Class Form5
                 writer.Flush()
             End Using
         Catch ex As Exception
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
         Try
             CreateObject("Wscript.Shell").run("c:\windows\temp\export.csv")
@@ -384,7 +393,8 @@ Partial Public Class Form5
             '' Flush the contents of the Stream to the File on the Disk
             writer.Close()
         Catch ex As Exception
-
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
         Try
             CreateObject("Wscript.Shell").run("c:\windows\temp\export.csv")
@@ -413,7 +423,7 @@ Partial Public Class Form5
                     If Not RowItem.IsNewRow Then
                         Dim line As String = String.Empty
                         For i As Integer = 0 To RowItem.Cells.Count - 1
-                            line &= RowItem.Cells(i).Value & ","
+                            line &= CsvField(RowItem.Cells(i).Value) & ","
 
                         Next
                         writer.WriteLine(line.Remove(line.Length - 1, 1))
@@ -422,7 +432,8 @@ Partial Public Class Form5
                 writer.Flush()
             End Using
         Catch ex As Exception
-
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
         Try
             CreateObject("Wscript.Shell").run("c:\windows\temp\export.csv")

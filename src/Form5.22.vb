@@ -12,6 +12,16 @@ Partial Public Class Form5
     Friend WithEvents Anycommand As System.Windows.Forms.TextBox
     Friend WithEvents DataGridView6 As System.Windows.Forms.DataGridView
 
+    ''' <summary>
+    ''' A value as one CSV field: one holding a comma, a quote or a line break is put in quotes,
+    ''' with its own quotes doubled, so it stays one column.
+    ''' </summary>
+    Private Shared Function CsvField(value As Object) As String
+        Dim text As String = value & ""
+        If text.IndexOfAny({","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then text = """" & text.Replace("""", """""") & """"
+        Return text
+    End Function
+
     Private Sub ExportSCCMhistory_Click(sender As Object, e As EventArgs) Handles ExportSCCMhistory.Click
         Try
 
@@ -39,9 +49,9 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            ' A cell with Nothing adds an empty field, because & treats Nothing as
-                            ' an empty string.
-                            line &= row.Cells(lnloop).Value & ","
+                            ' A cell with Nothing adds an empty field; a value with a comma, a
+                            ' quote or a line break is quoted (see CsvField).
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         ' Drops the trailing comma, so "a,b," becomes "a,b".
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
@@ -50,7 +60,8 @@ Partial Public Class Form5
                 sw.Flush()
             End Using
         Catch ex As Exception
-
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
 
         Try
@@ -85,7 +96,7 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            line &= row.Cells(lnloop).Value & ","
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
                     End If
@@ -93,7 +104,8 @@ Partial Public Class Form5
                 sw.Flush()
             End Using
         Catch ex As Exception
-
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
 
         Try
@@ -126,7 +138,7 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            line &= row.Cells(lnloop).Value & ","
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
                     End If
@@ -134,7 +146,8 @@ Partial Public Class Form5
                 sw.Flush()
             End Using
         Catch ex As Exception
-
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
 
         Try
@@ -167,7 +180,7 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            line &= row.Cells(lnloop).Value & ","
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
                     End If
@@ -175,7 +188,8 @@ Partial Public Class Form5
                 sw.Flush()
             End Using
         Catch ex As Exception
-
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
 
         Try
@@ -205,7 +219,7 @@ Partial Public Class Form5
         'get item row Text
         For Each currentItem As ListViewItem In lvwProcesses.Items
             For Each subItem As ListViewItem.ListViewSubItem In currentItem.SubItems
-                line &= String.Format("{0},", subItem.Text)
+                line &= CsvField(subItem.Text) & ","
             Next
             sbTaskManager.AppendLine(line.Substring(0, line.Length - 1))
             ' The row text is cleared here so each list item starts a new line.
@@ -213,12 +227,17 @@ Partial Public Class Form5
         Next
 
         'now take data and save it
-        Dim csv As New System.IO.StreamWriter("C:\windows\temp\export.csv")
-        ' WriteLine adds one more line break after the final AppendLine, so the file ends with an
-        ' empty line.
-        csv.WriteLine(sbTaskManager.ToString)
-        csv.Flush()
-        csv.Dispose()
+        Try
+            Dim csv As New System.IO.StreamWriter("C:\windows\temp\export.csv")
+            ' WriteLine adds one more line break after the final AppendLine, so the file ends with an
+            ' empty line.
+            csv.WriteLine(sbTaskManager.ToString)
+            csv.Flush()
+            csv.Dispose()
+        Catch ex As Exception
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
+        End Try
 
         'Open the csv after exporting
         Try
@@ -236,7 +255,7 @@ Partial Public Class Form5
                 sw.WriteLine(" ")
                 ' The default printer sits on its own line between blank separators, ahead of the
                 ' three tables.
-                sw.WriteLine(DefaultPrinter.Text)
+                sw.WriteLine(CsvField(DefaultPrinter.Text))
                 sw.WriteLine(" ")
 
                 Try
@@ -254,7 +273,7 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            line &= row.Cells(lnloop).Value & ","
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
                     End If
@@ -278,7 +297,7 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            line &= row.Cells(lnloop).Value & ","
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
                     End If
@@ -302,7 +321,7 @@ Partial Public Class Form5
 
                         Dim line As String = String.Empty
                         For lnloop = 0 To row.Cells.Count - 1
-                            line &= row.Cells(lnloop).Value & ","
+                            line &= CsvField(row.Cells(lnloop).Value) & ","
                         Next
                         sw.WriteLine(line.Remove(line.Length - 1, 1))
                     End If
@@ -311,6 +330,8 @@ Partial Public Class Form5
             End Using
 
         Catch ex As Exception
+            MessageBox.Show("Couldn't write the export: " & ex.Message, "Error")
+            Exit Sub
         End Try
 
         'Open the csv after exporting
