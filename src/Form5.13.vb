@@ -126,8 +126,8 @@ Partial Public Class Form5
             End Try
 
             'Cleanup
-            inParams.Dispose()
-            processToRun.Dispose()
+            If inParams IsNot Nothing Then inParams.Dispose()
+            If processToRun IsNot Nothing Then processToRun.Dispose()
 
         Catch
         End Try
@@ -215,8 +215,8 @@ Partial Public Class Form5
             End Try
 
             'Cleanup
-            inParams.Dispose()
-            processToRun.Dispose()
+            If inParams IsNot Nothing Then inParams.Dispose()
+            If processToRun IsNot Nothing Then processToRun.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("Could not create directory, " & Err.Description, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -300,8 +300,8 @@ Partial Public Class Form5
             End Try
 
             'Cleanup
-            inParams.Dispose()
-            processToRun.Dispose()
+            If inParams IsNot Nothing Then inParams.Dispose()
+            If processToRun IsNot Nothing Then processToRun.Dispose()
 
         Catch
         End Try
@@ -313,18 +313,23 @@ Partial Public Class Form5
         Dim folderPath As String = Directory.GetCurrentDirectory
 
         ' Writing through the C$ admin share needs administrative rights on the target. The True
-        ' argument overwrites files left by an earlier install.
-        My.Computer.FileSystem.CopyFile(folderPath & "\Remote_Assistance.exe",
-               "\\" & txtpcname & "\C$\Remote_Assistance\Remote_Assistance.exe",
-               True)
+        ' argument overwrites files left by an earlier install. A missing file or a share that
+        ' cannot be written is reported, and the spinner is still stopped below.
+        Try
+            My.Computer.FileSystem.CopyFile(folderPath & "\Remote_Assistance.exe",
+                   "\\" & txtpcname & "\C$\Remote_Assistance\Remote_Assistance.exe",
+                   True)
 
-        My.Computer.FileSystem.CopyFile(folderPath & "\SecureVNCPlugin.dsm",
-               "\\" & txtpcname & "\C$\Remote_Assistance\SecureVNCPlugin.dsm",
-               True)
+            My.Computer.FileSystem.CopyFile(folderPath & "\SecureVNCPlugin.dsm",
+                   "\\" & txtpcname & "\C$\Remote_Assistance\SecureVNCPlugin.dsm",
+                   True)
 
-        My.Computer.FileSystem.CopyFile(folderPath & "\ultravnc.ini",
-               "\\" & txtpcname & "\C$\Remote_Assistance\ultravnc.ini",
-               True)
+            My.Computer.FileSystem.CopyFile(folderPath & "\ultravnc.ini",
+                   "\\" & txtpcname & "\C$\Remote_Assistance\ultravnc.ini",
+                   True)
+        Catch ex As Exception
+            MessageBox.Show("Could not copy the files, " & ex.Message, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
 
         ' Stops the spinner started at the top. Each early exit above stops it as well, before
         ' returning.
@@ -384,8 +389,8 @@ Partial Public Class Form5
             'STOP THE REMOTE ASSISTANCE PROCESS
             Dim result As Integer
             ' The process is stopped before the delete because a running executable cannot be
-            ' removed. Both are separate Create calls that return without waiting, so the delete
-            ' may start before the kill has finished.
+            ' removed. Create returns without waiting, so the delete's own cmd stops it again first
+            ' and removes the folder only after that.
             Dim popd = "Taskkill /F /IM Remote_Assistance.EXE"
 
             Try
@@ -456,8 +461,8 @@ Partial Public Class Form5
             End Try
 
             'Cleanup
-            inParams.Dispose()
-            processToRun.Dispose()
+            If inParams IsNot Nothing Then inParams.Dispose()
+            If processToRun IsNot Nothing Then processToRun.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("Could not close process, " & Err.Description, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -476,7 +481,7 @@ Partial Public Class Form5
             Dim result As Integer
             ' /S removes the folder with everything in it, and /Q skips the confirmation prompt
             ' that would otherwise wait for input that never comes.
-            Dim popd = "CMD /C RD /S /Q C:\Remote_Assistance"
+            Dim popd = "CMD /C Taskkill /F /IM Remote_Assistance.EXE & RD /S /Q C:\Remote_Assistance"
 
             Try
 
@@ -546,8 +551,8 @@ Partial Public Class Form5
             End Try
 
             'Cleanup
-            inParams.Dispose()
-            processToRun.Dispose()
+            If inParams IsNot Nothing Then inParams.Dispose()
+            If processToRun IsNot Nothing Then processToRun.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("Could not remove directory C:\Remote_Assistance, " & Err.Description, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -565,11 +570,14 @@ Partial Public Class Form5
     ''' </summary>
     Private Sub SaveEMAnumber_Click(sender As Object, e As EventArgs) Handles SaveEMAnumber.Click
         Dim rkApp As Microsoft.Win32.RegistryKey
+        If SaveEMAnumberCombo.Text = "" Then
+            Exit Sub
+        End If
         '' CREATE SOFTWARE REGISTRY ENTRIES
         Try
             ' CreateSubKey opens a key that already exists, so these steps can run again for a
-            ' number that was saved before. Each step has its own Try, so one failure does not
-            ' stop the rest.
+            ' number that was saved before. A failure to write the number's own key or values is
+            ' reported and the number is not listed.
             rkApp = Registry.CurrentUser.OpenSubKey("Software", True)
             rkApp.CreateSubKey("RDT")
             rkApp.Close()
@@ -592,6 +600,8 @@ Partial Public Class Form5
             rkApp.Close()
 
         Catch ex As Exception
+            MessageBox.Show("Could not save the number, " & ex.Message, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         '' CREATE EMA DETAILS REGISTRY ENTRIES
         Try
@@ -602,6 +612,8 @@ Partial Public Class Form5
             rkApp.Close()
 
         Catch ex As Exception
+            MessageBox.Show("Could not save the number, " & ex.Message, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         '' CREATE PC NUMBER REGISTRY ENTRIES
         Try
@@ -611,7 +623,8 @@ Partial Public Class Form5
             rkApp.Close()
 
         Catch ex As Exception
-
+            MessageBox.Show("Could not save the number, " & ex.Message, "Error:", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Try
@@ -775,8 +788,8 @@ Partial Public Class Form5
         End Try
 
         'Cleanup
-        inParams.Dispose()
-        processToRun.Dispose()
+        If inParams IsNot Nothing Then inParams.Dispose()
+        If processToRun IsNot Nothing Then processToRun.Dispose()
 
     End Sub
 

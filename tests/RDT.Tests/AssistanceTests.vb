@@ -15,6 +15,21 @@ Public Class AssistanceTests
     End Sub
 
     <Fact>
+    Public Sub InstallWithAPackageFileMissingSaysSoAndStopsTheSpinner()
+        Dim form = LookedUp(Pc, "", Programs)
+        File.Move("ultravnc.ini", "ultravnc.ini.away")
+        Dim shown As List(Of String)
+        Try
+            shown = Click(form.InstallVNC)
+        Finally
+            File.Move("ultravnc.ini.away", "ultravnc.ini")
+        End Try
+
+        Assert.StartsWith("Could not copy the files, ", Assert.Single(shown))
+        Assert.Empty(Click(form.InstallVNC))
+    End Sub
+
+    <Fact>
     Public Sub InstallOnAPcWithoutCmdSaysSoAndStillCopies()
         Dim form = LookedUp(Pc, "", Programs(1))
 
@@ -40,6 +55,6 @@ Public Class AssistanceTests
 
         Assert.Empty(Click(form.CloseVNC))
 
-        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE", "CMD /C RD /S /Q C:\Remote_Assistance"}, Commands(Pc))
+        Assert.Equal({"Taskkill /F /IM Remote_Assistance.EXE", "CMD /C Taskkill /F /IM Remote_Assistance.EXE & RD /S /Q C:\Remote_Assistance"}, Commands(Pc))
     End Sub
 End Class
