@@ -17,8 +17,23 @@ Public Class ExportsTests
         Run(Sub()
                 form.DataGridView1.Rows.Add("7-Zip", "19.00", "20200101", "{23170F69}")
                 form.DataGridView1.Rows.Add("Notepad++", "8.1", Nothing, "{A1B2}")
+                form.DataGridView1.Rows.Add("Visual C++ 2015, x64", "14.0", Nothing, "{C3}")
             End Sub)
-        Assert.Equal({"PC2", Pc, " ", "Name,Version,Install Date,Product Code", "7-Zip,19.00,20200101,{23170F69}", "Notepad++,8.1,,{A1B2}"}, Export(form.ExportFullSoftwareList))
+        Assert.Equal({"PC2", Pc, " ", "Name,Version,Install Date,Product Code", "7-Zip,19.00,20200101,{23170F69}", "Notepad++,8.1,,{A1B2}", """Visual C++ 2015, x64"",14.0,,{C3}"}, Export(form.ExportFullSoftwareList))
+    End Sub
+
+    <Fact>
+    Public Sub ExportThatCannotBeWrittenIsReportedAndTheOldFileNotOpened()
+        Dim form = LookedUp(Pc, "")
+        Dim csv = Path.GetFullPath("c:/windows/temp/export.csv")
+        File.WriteAllText(csv, "old")
+        ClearJournal()
+        Dim shown As List(Of String)
+        Using viewer As New FileStream(csv, FileMode.Open, FileAccess.Read, FileShare.Read)
+            shown = Click(form.ExportFullSoftwareList)
+        End Using
+        Assert.StartsWith("Couldn't write the export: ", Assert.Single(shown))
+        Assert.Empty(Journal())
     End Sub
 
     <Fact>
