@@ -305,9 +305,9 @@ Partial Public Class Form5
             Dim sw As New System.IO.StreamWriter("\\" + txtpcname + "\c$\Program Files\RDT\CopyLocal.bat")
 
             sw.WriteLine("set SEE_MASK_NOZONECHECKS=1")
-            ' %1, %2 and %3 are the domain, user name and password passed on the command line in
-            ' Copylocalfiles.
-            sw.WriteLine("net use " + Inst_RemDriveLetter.Text + ": """ + TorvevelSDDirectory.Text + "\" + TorvevelSDBOX.Text + """ /user:%1\%2 %3")
+            ' %1 and %2 are the domain and user name passed on the command line in Copylocalfiles,
+            ' and RDT_PASSWORD the password it puts in the batch's environment.
+            sw.WriteLine("net use " + Inst_RemDriveLetter.Text + ": """ + TorvevelSDDirectory.Text + "\" + TorvevelSDBOX.Text + """ /user:%1\%2 %RDT_PASSWORD%")
             ' /S /E copies every subfolder, empty ones included, and /Z copies in restartable
             ' mode.
             sw.WriteLine("ROBOCOPY " + Inst_RemDriveLetter.Text + ":\ ""C:\Program Files\RDT\RDT\" + TorvevelSDBOX.Text + """ /S /E /Z")
@@ -316,7 +316,8 @@ Partial Public Class Form5
             sw.Close()
 
 
-        Catch
+        Catch ex As Exception
+            MsgBox(txtpcname + ": " + "Can't write CopyLocal.bat. " + ex.Message)
         End Try
 
 
@@ -348,7 +349,8 @@ Partial Public Class Form5
 
             sw.Close()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(txtpcname + ": " + "Can't write REMCOM.bat. " + ex.Message)
         End Try
 
 
@@ -369,7 +371,8 @@ Partial Public Class Form5
 
             sw.Close()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(txtpcname + ": " + "Can't write PAEXEC.bat. " + ex.Message)
         End Try
 
 
@@ -416,7 +419,8 @@ Partial Public Class Form5
             sw.Close()
 
 
-        Catch
+        Catch ex As Exception
+            MsgBox(txtpcname + ": " + "Can't write CopyLocalPAEXEC.bat. " + ex.Message)
         End Try
 
 
@@ -459,9 +463,13 @@ Partial Public Class Form5
                 Using InParameters As ManagementBaseObject =
                     processClass.GetMethodParameters("Create")
 
-                    ' The three trailing arguments must stay in this order to match %1 %2 %3 in
-                    ' CopyLocal.bat.
-                    InParameters("CommandLine") = """C:\Program Files\RDT\CopyLocal.bat"" " & domain & " " & username & " " & password
+                    ' The two trailing arguments must stay in this order to match %1 %2 in
+                    ' CopyLocal.bat. The password goes in the new process's environment, not on its
+                    ' command line, which anyone listing processes on the PC can read.
+                    InParameters("CommandLine") = """C:\Program Files\RDT\CopyLocal.bat"" " & domain & " " & username
+                    Dim StartupInformation As ManagementObject = New ManagementClass(ManagementScope, New ManagementPath("Win32_ProcessStartup"), ObjectGetOptions).CreateInstance()
+                    StartupInformation("EnvironmentVariables") = {"RDT_PASSWORD=" & password}
+                    InParameters("ProcessStartupInformation") = StartupInformation
 
                     Using OutParameters As ManagementBaseObject =
                 processClass.InvokeMethod("Create",

@@ -392,6 +392,7 @@ Partial Public Class Form5
                 Dim sidptr As IntPtr = Marshal.AllocHGlobal(SIDBytes.Length)
                 Marshal.Copy(SIDBytes, 0, sidptr, SIDBytes.Length)
                 ConvertSidToStringSid(sidptr, SIDString)
+                Marshal.FreeHGlobal(sidptr)
                 Return SIDString.Trim()
             Catch ex As Exception
             End Try
@@ -418,17 +419,20 @@ Partial Public Class Form5
         ' The bound only stops the loop in practice through CancellationPending. One step every
         ' 500 ms and a reset at 100 means the bar cycles about every 50 seconds.
         For i As Int64 = 1 To 999999999999999999
-            ' Only CancelAsync from RunAnyCommand_Click ends this loop, and it sets the bar back
-            ' to empty before leaving.
+            ' Only CancelAsync from the job that started the spinner ends this loop, and it sets
+            ' the bar back to empty before leaving. The bar belongs to the UI thread, so each
+            ' change is handed to it with BeginInvoke.
             If BackgroundWorkerSpinner.CancellationPending = True Then
-                MetroProgressBar.Value = 0
+                BeginInvoke(Sub() MetroProgressBar.Value = 0)
                 Exit For
             Else
-                MetroProgressBar.Value = MetroProgressBar.Value + 1
+                BeginInvoke(Sub()
+                                MetroProgressBar.Value = MetroProgressBar.Value + 1
 
-                If MetroProgressBar.Value = 100 Then
-                    MetroProgressBar.Value = 0
-                End If
+                                If MetroProgressBar.Value = 100 Then
+                                    MetroProgressBar.Value = 0
+                                End If
+                            End Sub)
             End If
             System.Threading.Thread.Sleep(500)
         Next
@@ -517,9 +521,9 @@ Partial Public Class Form5
             ' file's exit code.
             sw.WriteLine("set errortrack=%ERRORLEVEL%")
             sw.WriteLine("EXIT %errortrack%")
-            ' Any failure on the remote share is swallowed, and no batch file is left behind.
             sw.Close()
-        Catch
+        Catch ex As Exception
+            MsgBox(txtpcname + ": " + "Can't write InstallAny.bat. " + ex.Message)
         End Try
     End Sub
 

@@ -24,27 +24,8 @@ Namespace MetroFramework.Controls
         Inherits ComboBox
     End Class
 
-    ''' <summary>A progress bar whose Value may be set from a worker thread: the bar shows it on its own thread.</summary>
     Public Class MetroProgressBar
         Inherits ProgressBar
-
-        Private currentValue As Integer
-
-        Public Shadows Property Value As Integer
-            Get
-                Return currentValue
-            End Get
-            Set(newValue As Integer)
-                currentValue = newValue
-                If Not IsHandleCreated Then
-                    MyBase.Value = newValue
-                ElseIf InvokeRequired Then
-                    BeginInvoke(New Action(Sub() MyBase.Value = currentValue))
-                Else
-                    MyBase.Value = newValue
-                End If
-            End Set
-        End Property
     End Class
 End Namespace
 

@@ -3,7 +3,8 @@
 ' run over that namespace's instances; methods do their work on the PC's description (StdRegProv
 ' EnumKey/EnumValues/GetStringValue/SetStringValue, Win32_Process Create/GetOwner/GetOwnerSID, Win32_Service
 ' StartService/StopService/ChangeStartMode/Delete, Win32_Volume Defrag) with Windows' return codes,
-' and Put/Delete keep changes there. Only the members RDT's code calls.
+' and Put/Delete keep changes there; Create keeps a Win32_ProcessStartup's EnvironmentVariables with
+' the process. Only the members RDT's code calls.
 Namespace System.Management
     Public Enum AuthenticationLevel
         PacketPrivacy = 6
@@ -251,7 +252,7 @@ Namespace System.Management
                 Case "stdregprov.setstringvalue"
                     code = Host.SetStringValue(CLng(If(p("hDefKey"), &H80000002L)), p("sSubKeyName"), p("sValueName"), p("sValue"))
                 Case "win32_process.create"
-                    code = Create(CStr(p("CommandLine")), r)
+                    code = Create(CStr(p("CommandLine")), TryCast(p("ProcessStartupInformation"), ManagementBaseObject), r)
                 Case "win32_process.getowner"
                     If El.@user Is Nothing Then code = 2 Else r("User") = El.@user : r("Domain") = El.@domain
                 Case "win32_process.getownersid"
@@ -281,8 +282,9 @@ Namespace System.Management
         End Function
 
         ' Windows finds the program (a C:\ path, or a name in System32, Windows or System32\Wbem, .exe
-        ' optional) or returns 9; here the process is then only added to the PC, owned by the account.
-        Private Function Create(commandLine As String, r As ManagementBaseObject) As UInteger
+        ' optional) or returns 9; here the process is then only added to the PC, owned by the account,
+        ' with the EnvironmentVariables of its Win32_ProcessStartup, if one is given.
+        Private Function Create(commandLine As String, startup As ManagementBaseObject, r As ManagementBaseObject) As UInteger
             Dim m = Regex.Match(If(commandLine, ""), "^\s*(?:""([^""]*)""|(\S+))")
             If Not m.Success Then Return 21
             Dim program = m.Groups(1).Value & m.Groups(2).Value
@@ -293,7 +295,8 @@ Namespace System.Management
             Dim a = Host.Account
             Scope.Ns.Add(New XElement("Win32_Process", a.Attribute("user"), a.Attribute("domain"), a.Attribute("sid"),
                 New XElement("Name", IO.Path.GetFileName(found)), New XElement("ProcessId", New XAttribute("type", "UInt32"), id),
-                New XElement("CommandLine", commandLine), New XElement("ExecutablePath", "C:\" & found.Substring(Host.Folder.Length + 4).Replace("/"c, "\"c))))
+                New XElement("CommandLine", commandLine), New XElement("ExecutablePath", "C:\" & found.Substring(Host.Folder.Length + 4).Replace("/"c, "\"c)),
+                If(startup?("EnvironmentVariables") Is Nothing, Nothing, New XElement("EnvironmentVariables", CType(startup("EnvironmentVariables"), String()).Select(Function(v) New XElement("v", v))))))
             r("ProcessId") = CUInt(id)
             Return 0
         End Function
@@ -336,6 +339,11 @@ Namespace System.Management
             Me.New(path.Path)
             Me.Scope = scope
         End Sub
+
+        ' A new instance of the class (Win32_ProcessStartup for Create), to be filled in and passed.
+        Public Function CreateInstance() As ManagementObject
+            Return New ManagementObject() With {.ClassName = ClassName, .Scope = Scope}
+        End Function
     End Class
 
     Public NotInheritable Class ManagementDateTimeConverter

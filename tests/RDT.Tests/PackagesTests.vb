@@ -74,17 +74,31 @@ Public Class PackagesTests
         Listed(form)
         Run(Sub() form.Anycommand.Text = "setup.exe /quiet ""a b""")
         ClearJournal()
+        ' The spinner's worker runs with cross-thread checks on, as under a debugger.
+        Dim spun As ComponentModel.RunWorkerCompletedEventArgs = Nothing
+        Dim completed As ComponentModel.RunWorkerCompletedEventHandler = Sub(s, a) spun = a
+        AddHandler form.BackgroundWorkerSpinner.RunWorkerCompleted, completed
+        Control.CheckForIllegalCrossThreadCalls = True
+        Dim installAny As String(), shown As List(Of String)
+        Try
+            Dim job = Tasks.Task.Run(Function() Click(form.RunAnyCommand, DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.Yes))
+            installAny = WaitFor(Function() If(Journal().Any(), File.ReadAllLines(Rdt & "InstallAny.bat"), Nothing))
+            shown = job.Result
+            WaitFor(Function() spun)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+            RemoveHandler form.BackgroundWorkerSpinner.RunWorkerCompleted, completed
+        End Try
 
-        Dim job = Tasks.Task.Run(Function() Click(form.RunAnyCommand, DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.Yes))
-        Dim installAny = WaitFor(Function() If(Journal().Any(), File.ReadAllLines(Rdt & "InstallAny.bat"), Nothing))
-        Dim shown = job.Result
+        Assert.Null(spun.Error)
 
         Assert.Equal(5, shown.Count)
         Assert.Equal("Do you have enough space to copy 7zip locally to C:\program Files\RDT\RDT\7zip ?", shown(0))
         Assert.Matches("^Copy process started at : .* : with a process Id of : 4$", shown(1))
         Assert.Equal({"Please check the files have finished copying to \\" & Pc & "\program Files\RDT\RDT\7zip", "Copy complete? Do you want to Run : setup.exe /quiet ""a b"" : command line now ?", "The remote package run of 7zip on PC " & Pc & " finished with ExitCode : 0"}, shown.Skip(2))
-        Assert.Equal({"set SEE_MASK_NOZONECHECKS=1", "net use Z: """ & Share & "\7zip"" /user:%1\%2 %3", "ROBOCOPY Z:\ ""C:\Program Files\RDT\RDT\7zip"" /S /E /Z", "net use Z: /DELETE /YES", "EXIT 0"}, File.ReadAllLines(Rdt & "CopyLocal.bat"))
-        Assert.Equal({"""C:\Program Files\RDT\CopyLocal.bat"" LAB rdtadmin Sample-Pass1"}, Commands(Pc))
+        Assert.Equal({"set SEE_MASK_NOZONECHECKS=1", "net use Z: """ & Share & "\7zip"" /user:%1\%2 %RDT_PASSWORD%", "ROBOCOPY Z:\ ""C:\Program Files\RDT\RDT\7zip"" /S /E /Z", "net use Z: /DELETE /YES", "EXIT 0"}, File.ReadAllLines(Rdt & "CopyLocal.bat"))
+        Assert.Equal({"""C:\Program Files\RDT\CopyLocal.bat"" LAB rdtadmin"}, Commands(Pc))
+        Assert.Equal({"RDT_PASSWORD=" & Password}, XDocument.Load("/" & Pc & "/pc.xml").Descendants("EnvironmentVariables").Elements().Select(Function(v) v.Value))
         Assert.Equal({"set SEE_MASK_NOZONECHECKS=1", "cd /d ""%~dp0\RDT\7zip""", "setup.exe /quiet ""a b""", "set errortrack=%ERRORLEVEL%", "EXIT %errortrack%"}, installAny)
         Assert.Equal({"remcom.exe \\" & Pc & " ""c:\Program Files\RDT\InstallAny.bat"""}, Journal())
         Assert.False(File.Exists(Rdt & "InstallAny.bat"))
