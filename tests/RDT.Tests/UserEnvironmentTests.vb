@@ -50,7 +50,7 @@ Public Class UserEnvironmentTests
 
         Assert.Empty(Click(form.ExportUserDetails))
 
-        Assert.Equal({"PC1", Address, " ", "\\ps\P1,winspool,Ne01:", " ", "Host,User,Printer", "PC1,lab\ann,"",,ps,P1""", " ", "User,Drive,Remote Path", "lab\ann,H,\\fs\home", " ", "User,DSN,Driver", "lab\ann,Pay,sql.dll"}, File.ReadAllLines("c:/windows/temp/export.csv"))
+        Assert.Equal({"PC1", Address, " ", """\\ps\P1,winspool,Ne01:""", " ", "Host,User,Printer", "PC1,lab\ann,"",,ps,P1""", " ", "User,Drive,Remote Path", "lab\ann,H,\\fs\home", " ", "User,DSN,Driver", "lab\ann,Pay,sql.dll"}, File.ReadAllLines("c:/windows/temp/export.csv"))
         Assert.EndsWith("/c:/windows/temp/export.csv", WaitFor(Function() Journal().FirstOrDefault()))
     End Sub
 
