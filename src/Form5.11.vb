@@ -154,13 +154,7 @@ Partial Public Class Form5
             ' Mapping IPC$ with no local name creates a connection without a drive letter.
             ' Computer Management, started under the current user, then reaches the remote PC with
             ' these credentials.
-            Try
-                net.MapNetworkDrive("", "\\" & txtpcname & "\ipc$", False, userName1, Password1)
-            Catch ex As Exception
-                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-                PCNAME.Focus()
-                Exit Sub
-            End Try
+            If Not MapIpcSession(net, txtpcname, userName1, Password1) Then Exit Sub
             PCNAME.Focus()
             Dim wsh
             wsh = CreateObject("Wscript.Shell")

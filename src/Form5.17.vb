@@ -275,13 +275,7 @@ Partial Public Class Form5
 
         ' An empty local name maps IPC$ without a drive letter. It only authenticates the session,
         ' so the c$ path below opens with these credentials.
-        Try
-            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
-        Catch ex As Exception
-            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            PCNAME.Focus()
-            Exit Sub
-        End Try
+        If Not MapIpcSession(objNet, GlobalVariables.txtpcname, authUser, authPass) Then Exit Sub
 
         PCNAME.Focus()
 
@@ -318,13 +312,7 @@ Partial Public Class Form5
         Catch ex As Exception
         End Try
 
-        Try
-            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
-        Catch ex As Exception
-            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            PCNAME.Focus()
-            Exit Sub
-        End Try
+        If Not MapIpcSession(objNet, GlobalVariables.txtpcname, authUser, authPass) Then Exit Sub
 
         PCNAME.Focus()
 
@@ -360,13 +348,7 @@ Partial Public Class Form5
         Catch ex As Exception
         End Try
 
-        Try
-            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
-        Catch ex As Exception
-            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            PCNAME.Focus()
-            Exit Sub
-        End Try
+        If Not MapIpcSession(objNet, GlobalVariables.txtpcname, authUser, authPass) Then Exit Sub
 
         PCNAME.Focus()
 
@@ -402,13 +384,7 @@ Partial Public Class Form5
         Catch ex As Exception
         End Try
 
-        Try
-            objNet.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, authUser, authPass)
-        Catch ex As Exception
-            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            PCNAME.Focus()
-            Exit Sub
-        End Try
+        If Not MapIpcSession(objNet, GlobalVariables.txtpcname, authUser, authPass) Then Exit Sub
 
         PCNAME.Focus()
 

@@ -30,13 +30,7 @@ Partial Public Class Form5
             Catch
             End Try
             'Connect
-            Try
-                WSHNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, UserName, PassWord)
-            Catch ex As Exception
-                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-                PCNAME.Focus()
-                Exit Sub
-            End Try
+            If Not MapIpcSession(WSHNetwork, GlobalVariables.txtpcname, UserName, PassWord) Then Exit Sub
             PCNAME.Focus()
             'Open images folder of tftproot
             Try

@@ -122,13 +122,7 @@ Partial Public Class Form5
             End Try
             ' An empty local name authenticates the session without assigning a drive letter, so
             ' the following C$ open runs under these credentials.
-            Try
-                objNetwork.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, strNetPath, strPassword)
-            Catch ex As Exception
-                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-                PCNAME.Focus()
-                Exit Sub
-            End Try
+            If Not MapIpcSession(objNetwork, GlobalVariables.txtpcname, strNetPath, strPassword) Then Exit Sub
             Try
                 Dim strFilePath As String = "\\" & GlobalVariables.txtpcname & "\C$"
 
@@ -147,6 +141,21 @@ Partial Public Class Form5
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' Maps \\remotePc\ipc$ with the account through the WScript.Network object given. A refusal is
+    ''' shown as "Couldn't connect: …" and gives False, so the caller leaves its handler.
+    ''' </summary>
+    Private Function MapIpcSession(net As Object, remotePc As String, user As String, pass As String) As Boolean
+        Try
+            net.MapNetworkDrive("", "\\" & remotePc & "\ipc$", False, user, pass)
+            Return True
+        Catch ex As Exception
+            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
+            PCNAME.Focus()
+            Return False
+        End Try
+    End Function
 
     Public Function MapDrive(ByVal txtusername As String, ByVal txtpassword As String, ByVal txtdomain As String, ByVal txtpcname As String) As Boolean
         Dim strNetPath As String = GlobalVariables.domain + "\" + GlobalVariables.username

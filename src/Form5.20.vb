@@ -28,13 +28,7 @@ Partial Public Class Form5
         End Try
         ' An empty local name connects to the share without a drive letter. This only sets up an
         ' authenticated session to the PC.
-        Try
-            WSH.MapNetworkDrive("", "\\" & txtpcname & "\ipc$", False, user, pass)
-        Catch ex As Exception
-            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            PCNAME.Focus()
-            Exit Sub
-        End Try
+        If Not MapIpcSession(WSH, txtpcname, user, pass) Then Exit Sub
         PCNAME.Focus()
         Try
             Dim Shell As Object = CreateObject("Wscript.Shell")
@@ -82,13 +76,7 @@ Partial Public Class Form5
             WSH.RemoveNetworkDrive("\\" & GlobalVariables.txtpcname & "\admin$", True, False)
         Catch
         End Try
-        Try
-            WSH.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, user, pass)
-        Catch ex As Exception
-            MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-            PCNAME.Focus()
-            Exit Sub
-        End Try
+        If Not MapIpcSession(WSH, GlobalVariables.txtpcname, user, pass) Then Exit Sub
         PCNAME.Focus()
         Try
             Dim QRYRpceExec As String = "taskschd.msc /s /computer:" & GlobalVariables.txtpcname

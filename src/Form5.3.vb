@@ -564,13 +564,7 @@ Partial Public Class Form5
 
             End Try
             ' An empty local name connects without a drive letter.
-            Try
-                P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
-            Catch ex As Exception
-                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-                PCNAME.Focus()
-                Exit Sub
-            End Try
+            If Not MapIpcSession(P, GlobalVariables.txtpcname, tempusername3, temppassword3) Then Exit Sub
 
             Try
                 Dim execcommand As String
@@ -607,13 +601,7 @@ Partial Public Class Form5
             Catch
 
             End Try
-            Try
-                P.MapNetworkDrive("", "\\" & GlobalVariables.txtpcname & "\ipc$", False, tempusername3, temppassword3)
-            Catch ex As Exception
-                MessageBox.Show("Couldn't connect: " & ex.Message, "Error")
-                PCNAME.Focus()
-                Exit Sub
-            End Try
+            If Not MapIpcSession(P, GlobalVariables.txtpcname, tempusername3, temppassword3) Then Exit Sub
 
 
             Try
