@@ -17,11 +17,11 @@ Partial Public Class Form5
     Inherits MetroFramework.Forms.MetroForm
 
     ''' <summary>
-    ''' Runs the whole lookup whenever the form receives focus, not on a button click. It clears all
+    ''' Runs the whole lookup whenever the form is activated. It clears all
     ''' earlier results, resolves the name to IPv4, checks port 445, connects to WMI, then reads the
     ''' host name, logged-on users and pending-reboot state.
     ''' </summary>
-    Private Sub COmmand1_Click(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub Form5_Activated(sender As Object, e As EventArgs) Handles Me.Activated
 
         If PCNAME.Text = "" Then
 
