@@ -71,20 +71,20 @@ Partial Public Class Form5
                     Try
                         ' With no matching volume the loop never runs, and no message of any kind
                         ' is shown.
-                        For Each envVar As Management.ManagementObject In search.Get
+                        For Each volume As Management.ManagementObject In search.Get
                             MsgBox("Defrag started on C: Drive of : " & GlobalVariables.MachineName)
 
                             ' Defrag runs synchronously on the UI thread, so the form stays frozen
                             ' until the remote call returns. The returned object is the method's
                             ' exit code.
-                            outParams = envVar.InvokeMethod("Defrag", Nothing)
+                            outParams = volume.InvokeMethod("Defrag", Nothing)
 
                             ' The exit code is appended below the code table so it can be read
                             ' against the list above.
                             Message += " " & vbLf
                             Message += "Your Defrag finished with ExitCode : " & outParams
                             MsgBox(Message)
-                        Next envVar
+                        Next volume
                     Catch err As Exception
                         PCNAME.Focus()
                         MsgBox("Error Code : " & err.Message)
@@ -141,16 +141,16 @@ Partial Public Class Form5
                 Try
                     ' Service Name is the key of Win32_Service, so this matches one service or
                     ' none; none changes nothing and shows no message.
-                    For Each envVar As Management.ManagementObject In search.Get
+                    For Each service As Management.ManagementObject In search.Get
 
                         Dim inputparams As Management.ManagementBaseObject
-                        inputparams = envVar.GetMethodParameters("ChangeStartMode")
+                        inputparams = service.GetMethodParameters("ChangeStartMode")
 
                         inputparams("StartMode") = "Disabled"
 
-                        envVar.InvokeMethod("ChangeStartMode", inputparams, Nothing)
+                        service.InvokeMethod("ChangeStartMode", inputparams, Nothing)
 
-                    Next envVar
+                    Next service
                 Catch err As Exception
                     MsgBox(err.Message)
                 End Try

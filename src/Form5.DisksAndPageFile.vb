@@ -122,7 +122,7 @@ Partial Public Class Form5
 
     Private Sub CopyGreenlnkSD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CopyGreenlnkSD.Click
         'Copy to clipboard.
-        Dim content As String = CType(TorvevelSD.SelectedItem.ToString, String)
+        Dim content As String = TorvevelSD.SelectedItem.ToString
         ' Clipboard.SetText rejects an empty string, so blank items are skipped.
         If content <> String.Empty Then Clipboard.SetText(content)
     End Sub
@@ -283,15 +283,15 @@ Partial Public Class Form5
             Dim LogRecordPAGFILE As String = ""
             Dim objitemPRO As System.Management.ManagementObject
             For Each objitemPRO In resultCollectionPagefile.Get()
-                Dim SharedMemoryRAMInMB As Long
-                Dim SharedRAMPageFileMemoryname As String
-                Dim SharedMemoryRAMInGB As Long
-                ' InitialSize and MaximumSize are both in MB, whatever the variable names say.
+                Dim PageFileInitialSizeMB As Long
+                Dim PageFileName As String
+                Dim PageFileMaximumSizeMB As Long
+                ' InitialSize and MaximumSize are both in MB.
                 ' Each page file adds a line such as "C:\PAGEFILE.SYS 64 64".
-                SharedMemoryRAMInMB = objitemPRO("InitialSize").ToString()
-                SharedRAMPageFileMemoryname = UCase(objitemPRO("Name").ToString())
-                SharedMemoryRAMInGB = objitemPRO("MaximumSize").ToString()
-                LogRecordPAGFILE = LogRecordPAGFILE & SharedRAMPageFileMemoryname & " " & SharedMemoryRAMInMB & " " & SharedMemoryRAMInGB & vbCrLf
+                PageFileInitialSizeMB = objitemPRO("InitialSize").ToString()
+                PageFileName = UCase(objitemPRO("Name").ToString())
+                PageFileMaximumSizeMB = objitemPRO("MaximumSize").ToString()
+                LogRecordPAGFILE = LogRecordPAGFILE & PageFileName & " " & PageFileInitialSizeMB & " " & PageFileMaximumSizeMB & vbCrLf
 
             Next
 

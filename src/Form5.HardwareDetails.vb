@@ -79,11 +79,11 @@ Partial Public Class Form5
         If Not MapIpcSession(WSH, GlobalVariables.txtpcname, user, pass) Then Exit Sub
         PCNAME.Focus()
         Try
-            Dim QRYRpceExec As String = "taskschd.msc /s /computer:" & GlobalVariables.txtpcname
+            Dim QRYTaskSched As String = "taskschd.msc /s /computer:" & GlobalVariables.txtpcname
             Dim Shell As Object = CreateObject("Wscript.Shell")
             ' Run without the wait flag returns as soon as the console starts, so the IPC$
             ' connection is kept for it.
-            Shell.run(QRYRpceExec)
+            Shell.run(QRYTaskSched)
         Catch
         End Try
     End Sub

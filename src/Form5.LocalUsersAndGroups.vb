@@ -58,17 +58,16 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Remove the user from the group 
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
             ' c:\Progra~1 must resolve to the same "Program Files" folder the script was written
             ' to above. The short form keeps a space out of the quoted command line.
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalUserRemove.vbs" + """"
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalUserRemove.vbs" + """"
             Try
                 ' Window style 0 runs the process hidden. True makes Run wait until remcom exits,
                 ' so the refresh below sees the finished change.
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 ' Only reached when Run does not throw. If it throws, the failure is shown and
                 ' the list stays as it was.
                 refreshusers()
@@ -119,13 +118,12 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Add the user to the group 
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\DomainLocalAdd.vbs" + """"
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\DomainLocalAdd.vbs" + """"
             Try
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 refreshusers()
 
             Catch ex As Exception
@@ -168,13 +166,12 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Remove the user from the group 
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\DomainLocalRemove.vbs" + """"
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\DomainLocalRemove.vbs" + """"
             Try
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 refreshusers()
 
             Catch ex As Exception
@@ -217,13 +214,12 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Add the user to the group 
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalUserAdd.vbs" + """"
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalUserAdd.vbs" + """"
             Try
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 refreshusers()
 
             Catch ex As Exception
@@ -266,13 +262,12 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Delete the user
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalUserRemove.vbs" + """"
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalUserRemove.vbs" + """"
             Try
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 ' Refreshuserslist is used here instead of refreshusers because the account itself
                 ' is gone.
                 Refreshuserslist()
@@ -319,13 +314,12 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Create the group
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalGroupCreate.vbs" + """"
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalGroupCreate.vbs" + """"
             Try
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 ' The new group, named in GROUPSVALUE1, shows in the reloaded list.
                 refreshgroups()
 
@@ -370,13 +364,12 @@ Partial Public Class Form5
                 Exit Sub
             End Try
             'Delete the group
-            Dim strMachineID As String
-            Dim objMachineID As Object
-            Dim strBathComm As String
-            objMachineID = CreateObject("Wscript.Shell")
-            strMachineID = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalGroupRemove.vbs" + """"
+            Dim strCommand As String
+            Dim objShell As Object
+            objShell = CreateObject("Wscript.Shell")
+            strCommand = "remcom.exe \\" + GlobalVariables.txtpcname + " /user:" + GlobalVariables.domain + "\" + GlobalVariables.username + " /pwd:" + GlobalVariables.password + " " + """" + "cscript c:\Progra~1\RDT\RDT\LocalGroupRemove.vbs" + """"
             Try
-                strBathComm = objMachineID.run(strMachineID, 0, True)
+                objShell.run(strCommand, 0, True)
                 refreshgroups()
             Catch ex As Exception
                 MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)
@@ -389,13 +382,11 @@ Partial Public Class Form5
 
     Private Sub groupview1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles groupview1.SelectedIndexChanged
         Try
-            Dim GROUPSVALUE1 As String
+            Dim selectedGroup As String
             ' SelectedItem is Nothing once the selection is cleared, for example by Items.Clear.
             ' The resulting exception is swallowed, so the text box keeps its last value.
-            GROUPSVALUE1 = groupview1.SelectedItem.ToString
-            ' The local variable hides the field of the same name, so Me. is needed to reach the
-            ' text box.
-            Me.GROUPSVALUE2.Text = GROUPSVALUE1
+            selectedGroup = groupview1.SelectedItem.ToString
+            Me.GROUPSVALUE2.Text = selectedGroup
         Catch ex As Exception
 
         End Try
@@ -404,10 +395,10 @@ Partial Public Class Form5
 
     Private Sub userview1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles userview1.SelectedIndexChanged
         Try
-            Dim GROUPSVALUE2 As String
+            Dim selectedUser As String
             ' A user picked in the group member list becomes the user name for the next action.
-            GROUPSVALUE2 = userview1.SelectedItem.ToString
-            Me.GROUPSVALUE1.Text = GROUPSVALUE2
+            selectedUser = userview1.SelectedItem.ToString
+            Me.GROUPSVALUE1.Text = selectedUser
         Catch ex As Exception
 
         End Try
@@ -415,10 +406,9 @@ Partial Public Class Form5
 
     Private Sub userlist_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Userlist.SelectedIndexChanged
         Try
-            Dim GROUPSVALUE1 As String
-            ' The local variable hides the GROUPSVALUE1 field, so Me.GROUPSVALUE1 is the text box.
-            GROUPSVALUE1 = Userlist.SelectedItem.ToString
-            Me.GROUPSVALUE1.Text = GROUPSVALUE1
+            Dim selectedUser As String
+            selectedUser = Userlist.SelectedItem.ToString
+            Me.GROUPSVALUE1.Text = selectedUser
         Catch ex As Exception
 
         End Try
@@ -514,7 +504,6 @@ Partial Public Class Form5
                 Dim searcher As New ManagementObjectSearcher(scope, query)
 
                 For Each gpgroup As ManagementObject In searcher.Get
-                    Dim records(1) As String
 
                     groupview1.Items.Add(gpgroup.GetPropertyValue("Name"))
 

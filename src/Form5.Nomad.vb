@@ -78,9 +78,9 @@ Partial Public Class Form5
             Dim DestinationClass As ManagementClass
             Dim managementScope1 As ManagementScope = Nothing
             Dim input As ManagementBaseObject = Nothing
-            Dim Hec As Microsoft.Win32.RegistryHive
+            Dim hive As Microsoft.Win32.RegistryHive
 
-            Hec = Microsoft.Win32.RegistryHive.LocalMachine
+            hive = Microsoft.Win32.RegistryHive.LocalMachine
 
             Dim Options As ConnectionOptions = New ConnectionOptions
             ' StdRegProv is reached through root\DEFAULT, so this scope is separate from the cimv2
@@ -105,7 +105,7 @@ Partial Public Class Form5
             input = DestinationClass.GetMethodParameters("GetStringValue")
             ' RegistryHive.LocalMachine is the Int32 -2147483646. Hex gives "80000002", and CLng
             ' of "&H80000002" gives 2147483650, the unsigned hive number hDefKey takes.
-            input.SetPropertyValue("hDefKey", CLng("&H" + Hex(Hec)))
+            input.SetPropertyValue("hDefKey", CLng("&H" + Hex(hive)))
             input.SetPropertyValue("sSubKeyName", "SOFTWARE\1E\NomadBranch")
             input.SetPropertyValue("sValueName", "ProductVersion")
 
@@ -116,7 +116,7 @@ Partial Public Class Form5
 
             ' This second lookup covers a 32-bit install registered under the Wow6432Node branch.
             If NomadProductVersionValue.Text = "" Then
-                input.SetPropertyValue("hDefKey", CLng("&H" + Hex(Hec)))
+                input.SetPropertyValue("hDefKey", CLng("&H" + Hex(hive)))
                 input.SetPropertyValue("sSubKeyName", "SOFTWARE\Wow6432Node\1E\NomadBranch")
                 input.SetPropertyValue("sValueName", "ProductVersion")
 
@@ -128,7 +128,7 @@ Partial Public Class Form5
 
             ' The same input object is reused, so all three parameters are set again before each
             ' call.
-            input.SetPropertyValue("hDefKey", CLng("&H" + Hex(Hec)))
+            input.SetPropertyValue("hDefKey", CLng("&H" + Hex(hive)))
             input.SetPropertyValue("sSubKeyName", "SOFTWARE\1E\PXELiteServer")
             input.SetPropertyValue("sValueName", "ProductVersion")
 
@@ -136,7 +136,7 @@ Partial Public Class Form5
             PXEProductVersionValue.Text = sValue1
 
             If PXEProductVersionValue.Text = "" Then
-                input.SetPropertyValue("hDefKey", CLng("&H" + Hex(Hec)))
+                input.SetPropertyValue("hDefKey", CLng("&H" + Hex(hive)))
                 input.SetPropertyValue("sSubKeyName", "SOFTWARE\Wow6432Node\1E\PXELiteServer")
                 input.SetPropertyValue("sValueName", "ProductVersion")
 

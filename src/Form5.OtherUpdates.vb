@@ -178,7 +178,7 @@ Partial Public Class Form5
             Userlist.Items.Clear()
             Try
                 Dim scope As ManagementScope
-                Dim strLogFileName As String
+                Dim strQuery As String
                 Dim query As SelectQuery
                 Dim search As ManagementObjectSearcher
                 Dim info As ManagementObject
@@ -197,8 +197,8 @@ Partial Public Class Form5
                 scope = New System.Management.ManagementScope(strPCName, connection)
                 ' LocalAccount='True' limits the list to accounts defined on that PC, leaving out
                 ' domain accounts.
-                strLogFileName = "Select * from Win32_UserAccount Where LocalAccount='True'"
-                query = New SelectQuery(strLogFileName)
+                strQuery = "Select * from Win32_UserAccount Where LocalAccount='True'"
+                query = New SelectQuery(strQuery)
                 search = New ManagementObjectSearcher(scope, query)
                 For Each info In search.Get
                     Dim str(0 To 1) As String
@@ -219,7 +219,7 @@ Partial Public Class Form5
         Userlist.Items.Clear()
         Try
             Dim scope As ManagementScope
-            Dim strLogFileName As String
+            Dim strQuery As String
             Dim query As SelectQuery
             Dim search As ManagementObjectSearcher
             Dim info As ManagementObject
@@ -233,8 +233,8 @@ Partial Public Class Form5
             connection.Authority = "NTLMDOMAIN:" + domain
             connection.Authentication = Management.AuthenticationLevel.PacketPrivacy
             scope = New System.Management.ManagementScope(strPCName, connection)
-            strLogFileName = "Select * from Win32_UserAccount Where LocalAccount='True'"
-            query = New SelectQuery(strLogFileName)
+            strQuery = "Select * from Win32_UserAccount Where LocalAccount='True'"
+            query = New SelectQuery(strQuery)
             search = New ManagementObjectSearcher(scope, query)
             For Each info In search.Get
                 Dim str(0 To 1) As String
@@ -266,8 +266,8 @@ Partial Public Class Form5
             Dim strHotfixDisplayName As String
             Dim strHotfixInstallDay As String
             Dim strCategoryName As String
-            Dim strProductNames0 As String()
             Dim strProductNames As String()
+            Dim strHotfixNames As String()
             Dim hklm As RegistryHive = RegistryHive.LocalMachine
             UpdatesLabel.Text = Nothing
             UpdatesLabel.Text = "Displaying Other Updates"
@@ -310,9 +310,9 @@ Partial Public Class Form5
                 ' number.
                 inputParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hklm)))
                 inputParams.SetPropertyValue("sSubKeyName", strProductSubKeyLocation)
-                strProductNames0 = DirectCast(regProv.InvokeMethod("EnumKey", inputParams, Nothing).Properties("sNames").Value, String())
+                strProductNames = DirectCast(regProv.InvokeMethod("EnumKey", inputParams, Nothing).Properties("sNames").Value, String())
                 Try
-                    For Each strProductName In strProductNames0
+                    For Each strProductName In strProductNames
                         ' A fresh StdRegProv is bound to the same scope for each product, once the
                         ' previous one is disposed.
                         regProv.Dispose()
@@ -323,12 +323,12 @@ Partial Public Class Form5
                         inputParams.SetPropertyValue(
                             "sSubKeyName",
                             strProductSubKeyLocation & strProductName & "\Patches")
-                        strProductNames = DirectCast(regProv.InvokeMethod("EnumKey", inputParams, Nothing).Properties("sNames").Value, String())
+                        strHotfixNames = DirectCast(regProv.InvokeMethod("EnumKey", inputParams, Nothing).Properties("sNames").Value, String())
 
                         Try
                             ' A product with no Patches subkeys returns no names. The loop then
                             ' throws, and this Try drops only that product, not the rest.
-                            For Each strHotfixName In strProductNames
+                            For Each strHotfixName In strHotfixNames
                                 inputParams = regProv.GetMethodParameters("GetStringValue")
                                 inputParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hklm)))
                                 inputParams.SetPropertyValue(

@@ -88,21 +88,21 @@ Partial Public Class Form5
         Dim mInParams As ManagementBaseObject = Nothing
         Dim hive As RegistryHive
         Dim regResult As String = ""
-        Dim conect As New ConnectionOptions
+        Dim connection As New ConnectionOptions
 
         ' Set hive:
         hive = RegistryHive.LocalMachine
         SCCMProvisioningMode.Text = ""
 
         ' Add full authentication priviledges:
-        conect.Username = username
-        conect.Password = password
-        conect.Timeout = TimeSpan.FromSeconds(30)
-        conect.Authority = ("NTLMDOMAIN:") + domain
-        conect.Authentication = AuthenticationLevel.PacketPrivacy
+        connection.Username = username
+        connection.Password = password
+        connection.Timeout = TimeSpan.FromSeconds(30)
+        connection.Authority = ("NTLMDOMAIN:") + domain
+        connection.Authentication = AuthenticationLevel.PacketPrivacy
         ' Connect to WMI:
         Dim uri As String = "\\" + txtpcname + "\root\DEFAULT"
-        scope = New ManagementScope(uri, conect)
+        scope = New ManagementScope(uri, connection)
 
 
         ' If the connection fails the label stays empty and nothing is read.

@@ -53,7 +53,7 @@ Partial Public Class Form5
             Dim result As Integer
             ' A running Remote_Assistance.exe keeps its file locked, so it is stopped first to let
             ' the later copy overwrite it. A failure here is swallowed and the install carries on.
-            Dim popd = "Taskkill /F /IM Remote_Assistance.EXE"
+            Dim command = "Taskkill /F /IM Remote_Assistance.EXE"
 
             Try
 
@@ -93,7 +93,7 @@ Partial Public Class Form5
                 ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
-                inParams.SetPropertyValue("CommandLine", popd)
+                inParams.SetPropertyValue("CommandLine", command)
 
                 ' Invoke the method on the ManagementClass object
                 outParams = processToRun.InvokeMethod("Create", inParams, Nothing)
@@ -144,7 +144,7 @@ Partial Public Class Form5
             Dim result As Integer
             ' If the folder already exists, MD fails inside cmd, but Create still returns 0, so
             ' reinstalling over an existing folder goes ahead without a message.
-            Dim popd = "CMD /C MD C:\Remote_Assistance"
+            Dim command = "CMD /C MD C:\Remote_Assistance"
 
             Try
 
@@ -180,7 +180,7 @@ Partial Public Class Form5
                 ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
-                inParams.SetPropertyValue("CommandLine", popd)
+                inParams.SetPropertyValue("CommandLine", command)
 
                 ' Invoke the method on the ManagementClass object
                 outParams = processToRun.InvokeMethod("Create", inParams, Nothing)
@@ -234,7 +234,7 @@ Partial Public Class Form5
             Dim result As Integer
             ' /E edits the existing ACL instead of replacing it, /T applies it to everything below
             ' the folder, /C keeps going past errors, and /G Users:R grants read access.
-            Dim popd = "cmd /c cacls C:\Remote_Assistance /T /E /C /G Users:R"
+            Dim command = "cmd /c cacls C:\Remote_Assistance /T /E /C /G Users:R"
 
             Try
 
@@ -270,7 +270,7 @@ Partial Public Class Form5
                 ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
-                inParams.SetPropertyValue("CommandLine", popd)
+                inParams.SetPropertyValue("CommandLine", command)
 
                 ' Invoke the method on the ManagementClass object
                 outParams = processToRun.InvokeMethod("Create", inParams, Nothing)
@@ -391,7 +391,7 @@ Partial Public Class Form5
             ' The process is stopped before the delete because a running executable cannot be
             ' removed. Create returns without waiting, so the delete's own cmd stops it again first
             ' and removes the folder only after that.
-            Dim popd = "Taskkill /F /IM Remote_Assistance.EXE"
+            Dim command = "Taskkill /F /IM Remote_Assistance.EXE"
 
             Try
 
@@ -428,7 +428,7 @@ Partial Public Class Form5
                 ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
-                inParams.SetPropertyValue("CommandLine", popd)
+                inParams.SetPropertyValue("CommandLine", command)
 
                 ' Invoke the method on the ManagementClass object
                 outParams = processToRun.InvokeMethod("Create", inParams, Nothing)
@@ -481,7 +481,7 @@ Partial Public Class Form5
             Dim result As Integer
             ' /S removes the folder with everything in it, and /Q skips the confirmation prompt
             ' that would otherwise wait for input that never comes.
-            Dim popd = "CMD /C Taskkill /F /IM Remote_Assistance.EXE & RD /S /Q C:\Remote_Assistance"
+            Dim command = "CMD /C Taskkill /F /IM Remote_Assistance.EXE & RD /S /Q C:\Remote_Assistance"
 
             Try
 
@@ -518,7 +518,7 @@ Partial Public Class Form5
                 ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
-                inParams.SetPropertyValue("CommandLine", popd)
+                inParams.SetPropertyValue("CommandLine", command)
 
                 ' Invoke the method on the ManagementClass object
                 outParams = processToRun.InvokeMethod("Create", inParams, Nothing)
@@ -722,7 +722,7 @@ Partial Public Class Form5
         ' WMIC runs on the remote computer, started through Win32_Process.Create, and /node points
         ' it at that same machine. Chr(34) keeps the braces of the schedule ID inside quotes, and
         ' /NOINTERACTIVE stops WMIC from waiting for a confirmation nobody can give.
-        Dim popd = "WMIC /node:" + txtpcname + " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " + Chr(34) + "{00000000-0000-0000-0000-000000000051}" + Chr(34) & " /NOINTERACTIVE"
+        Dim command = "WMIC /node:" + txtpcname + " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " + Chr(34) + "{00000000-0000-0000-0000-000000000051}" + Chr(34) & " /NOINTERACTIVE"
 
         Try
 
@@ -755,7 +755,7 @@ Partial Public Class Form5
             ' There are no ins parameters but an out parameter
             inParams = processToRun.GetMethodParameters("Create")
 
-            inParams.SetPropertyValue("CommandLine", popd)
+            inParams.SetPropertyValue("CommandLine", command)
 
             ' Invoke the method on the ManagementClass object
             outParams = processToRun.InvokeMethod("Create", inParams, Nothing)

@@ -285,11 +285,10 @@ Partial Public Class Form5
         Dim outputArgs As ManagementBaseObject
 
         Dim code As Integer
-        ' VB names are case-insensitive, so the strCommand passed to Create below is this string.
         ' WMIC runs on the target itself and uses /node to call SMS_Client.TriggerSchedule there.
         ' For PC01 it reads WMIC /node:PC01 /namespace:\\root\ccm path sms_client CALL
         ' TriggerSchedule "{...0001}" /NOINTERACTIVE.
-        Dim strcommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000001}" & """" & " /NOINTERACTIVE"
+        Dim strCommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000001}" & """" & " /NOINTERACTIVE"
         Try
             Dim Conn As New ConnectionOptions
             Dim Path As String
@@ -414,7 +413,7 @@ Partial Public Class Form5
 
         Dim code As Integer
         ' Only the schedule ID differs from SCCMButton162's command.
-        Dim strcommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000002}" & """" & " /NOINTERACTIVE"
+        Dim strCommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000002}" & """" & " /NOINTERACTIVE"
         Try
             Dim Conn As New ConnectionOptions
             Dim Path As String
@@ -526,7 +525,7 @@ Partial Public Class Form5
         Dim outputArgs As ManagementBaseObject
 
         Dim code As Integer
-        Dim strcommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000003}" & """" & " /NOINTERACTIVE"
+        Dim strCommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000003}" & """" & " /NOINTERACTIVE"
         Try
             Dim Conn As New ConnectionOptions
             Dim Path As String
@@ -638,7 +637,7 @@ Partial Public Class Form5
         Dim outputArgs As ManagementBaseObject
 
         Dim code As Integer
-        Dim strcommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000021}" & """" & " /NOINTERACTIVE"
+        Dim strCommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000021}" & """" & " /NOINTERACTIVE"
         Try
             Dim Conn As New ConnectionOptions
             Dim Path As String
@@ -750,7 +749,7 @@ Partial Public Class Form5
         Dim outputArgs As ManagementBaseObject
 
         Dim code As Integer
-        Dim strcommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000108}" & """" & " /NOINTERACTIVE"
+        Dim strCommand As String = "WMIC /node:" & txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule " & """" & "{00000000-0000-0000-0000-000000000108}" & """" & " /NOINTERACTIVE"
         Try
             Dim Conn As New ConnectionOptions
             Dim Path As String

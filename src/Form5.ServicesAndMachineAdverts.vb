@@ -271,7 +271,7 @@ Partial Public Class Form5
             Dim GetDisplayName As String = Nothing
             Dim GetName As String = Nothing
             Dim GetState As String = Nothing
-            Dim GetStartModa As String = Nothing
+            Dim GetStartMode As String = Nothing
 
             ' The grid is cleared before connecting, so a failed connection leaves it empty
             ' instead of showing another machine's services.
@@ -307,9 +307,9 @@ Partial Public Class Form5
                     GetDisplayName = objObjectCollectionWmi("DisplayName")
                     GetName = objObjectCollectionWmi("Name")
                     GetState = objObjectCollectionWmi("State")
-                    GetStartModa = objObjectCollectionWmi("StartMode")
+                    GetStartMode = objObjectCollectionWmi("StartMode")
                     ' The column order matters: Name must stay first for the cell click handler.
-                    DataGridView7.Rows.Add(GetName, GetDisplayName, GetState, GetStartModa)
+                    DataGridView7.Rows.Add(GetName, GetDisplayName, GetState, GetStartMode)
                 Next
             Catch ex As Exception
                 MessageBox.Show("Couldn't connect: " & ex.Message, "Error")

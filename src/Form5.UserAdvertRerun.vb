@@ -268,8 +268,8 @@ Partial Public Class Form5
                     ' before the retrieval trigger is launched.
                     Threading.Thread.Sleep(5000)
 
-                    'UserPolicyRetreival
-                    Dim PolicyRetreval As String = "WMIC /node:" & GlobalVariables.txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule ""{00000000-0000-0000-0000-000000000001}"" /NOINTERACTIVE"
+                    'UserPolicyRetrieval
+                    Dim PolicyRetrieval As String = "WMIC /node:" & GlobalVariables.txtpcname & " /namespace:\\root\ccm path sms_client CALL TriggerSchedule ""{00000000-0000-0000-0000-000000000001}"" /NOINTERACTIVE"
                     Try
                         Dim options As New ConnectionOptions()
                         Dim OptionsScope As String = "\\" & GlobalVariables.txtpcname & "\root\cimv2:Win32_Process"
@@ -295,7 +295,7 @@ Partial Public Class Form5
                         'Define the ManagementClass
                         processToGetAdvert.Scope = myScopeAdvert
                         inParamsAdvert = processToGetAdvert.GetMethodParameters("Create")
-                        inParamsAdvert.SetPropertyValue("CommandLine", PolicyRetreval)
+                        inParamsAdvert.SetPropertyValue("CommandLine", PolicyRetrieval)
                         retValueAdvert = Convert.ToInt32((processToGetAdvert.InvokeMethod("Create", inParamsAdvert, Nothing))("returnValue"))
                         Select Case retValueAdvert
                             Case 0
@@ -335,15 +335,15 @@ Partial Public Class Form5
     ''' the machine re-run reads.
     ''' </summary>
     Private Sub DataGridView8_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView8.CellClick
-        Dim selectedRowIndex As String = Nothing
+        Dim selectedCellValue As String = Nothing
         ' This reads CurrentRow rather than e.RowIndex, so it reflects the row the grid has made
         ' current.
-        selectedRowIndex = DataGridView8.CurrentRow.Cells(0).Value
-        AdvIDMachine.Text = selectedRowIndex
-        selectedRowIndex = DataGridView8.CurrentRow.Cells(1).Value
-        PkgIDMachine.Text = selectedRowIndex
-        selectedRowIndex = DataGridView8.CurrentRow.Cells(2).Value
-        AdvertNameMachine.Text = selectedRowIndex
+        selectedCellValue = DataGridView8.CurrentRow.Cells(0).Value
+        AdvIDMachine.Text = selectedCellValue
+        selectedCellValue = DataGridView8.CurrentRow.Cells(1).Value
+        PkgIDMachine.Text = selectedCellValue
+        selectedCellValue = DataGridView8.CurrentRow.Cells(2).Value
+        AdvertNameMachine.Text = selectedCellValue
     End Sub
 
     ''' <summary>
@@ -351,13 +351,13 @@ Partial Public Class Form5
     ''' package ID names the registry key, and the advert ID matches the schedule.
     ''' </summary>
     Private Sub DataGridView25_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView25.CellClick
-        Dim selectedRowIndex As String = Nothing
-        selectedRowIndex = DataGridView25.CurrentRow.Cells(0).Value
-        AdvIDUser.Text = selectedRowIndex
-        selectedRowIndex = DataGridView25.CurrentRow.Cells(1).Value
-        PkgIDUser.Text = selectedRowIndex
-        selectedRowIndex = DataGridView25.CurrentRow.Cells(2).Value
-        AdvertNameUser.Text = selectedRowIndex
+        Dim selectedCellValue As String = Nothing
+        selectedCellValue = DataGridView25.CurrentRow.Cells(0).Value
+        AdvIDUser.Text = selectedCellValue
+        selectedCellValue = DataGridView25.CurrentRow.Cells(1).Value
+        PkgIDUser.Text = selectedCellValue
+        selectedCellValue = DataGridView25.CurrentRow.Cells(2).Value
+        AdvertNameUser.Text = selectedCellValue
     End Sub
 
     Private Sub ForceReboot_Click(sender As Object, e As EventArgs) Handles ForceReboot.Click

@@ -39,10 +39,8 @@ Partial Public Class Form5
                     KeyboardLayout.Text = "....."
                     Dim Subkey1 As Object
                     Subkey1 = ""
-                    Dim Subkey2 As Object
-                    Subkey2 = userdomainComboBox.Text
-                    Dim StrValueName As Object
-                    StrValueName = GlobalVariables.txtpcname
+                    Dim domainUser As Object
+                    domainUser = userdomainComboBox.Text
                     Dim subkey6 As String = ""
                     Dim objWMIService As ManagementScope = Nothing
                     Dim objRegistry As ManagementClass = Nothing
@@ -110,7 +108,7 @@ Partial Public Class Form5
                                     objInputParameters = objRegistry.InvokeMethod("GetStringValue", objInputParameters, Nothing)
                                     strValue = objInputParameters("sValue")
                                     DefaultPrinter.Text = strValue
-                                    DataGridViewPrinters.Rows.Add(Host.Text, Subkey2, arrSubkey)
+                                    DataGridViewPrinters.Rows.Add(Host.Text, domainUser, arrSubkey)
                                 Catch ex As Exception
 
                                 End Try
@@ -159,7 +157,7 @@ Partial Public Class Form5
                                     objInputParameters.SetPropertyValue("sValueName", "RemotePath")
                                     objInputParameters = objRegistry.InvokeMethod("GetStringValue", objInputParameters, Nothing)
                                     strValue = objInputParameters("sValue")
-                                    DataGridViewNetwork.Rows.Add(Subkey2, Subkey1, strValue)
+                                    DataGridViewNetwork.Rows.Add(domainUser, Subkey1, strValue)
                                 Catch ex As Exception
 
                                 End Try
@@ -195,7 +193,7 @@ Partial Public Class Form5
                                     objInputParameters.SetPropertyValue("sValueName", "Driver")
                                     objInputParameters = objRegistry.InvokeMethod("GetStringValue", objInputParameters, Nothing)
                                     strValue = objInputParameters("sValue")
-                                    DataGridViewODBC.Rows.Add(Subkey2, Subkey1, strValue)
+                                    DataGridViewODBC.Rows.Add(domainUser, Subkey1, strValue)
                                 Catch ex As Exception
 
                                 End Try

@@ -156,12 +156,12 @@ Partial Public Class Form5
                 objMachineInParamsMC.SetPropertyValue("CommandLine", cmdstring)
 
                 'fire the command
-                Dim objmctDotCreateMCReturn = objMachineClassMC.InvokeMethod("Create", objMachineInParamsMC, Nothing)
+                Dim outParams = objMachineClassMC.InvokeMethod("Create", objMachineInParamsMC, Nothing)
                 'check the success code
-                Dim mctrc = Convert.ToInt32(objmctDotCreateMCReturn("returnValue"))
+                Dim returnCode = Convert.ToInt32(outParams("returnValue"))
                 ' A returnValue of 0 only means the process was created. RD's own result is not
                 ' read, so the success label does not confirm the folder is gone.
-                Select Case mctrc
+                Select Case returnCode
                     Case (0)
                         Label1175.Text = "Successful WMI FIX on : " & txtpcname
 
@@ -178,7 +178,7 @@ Partial Public Class Form5
                     Case 21
                         Throw New System.ApplicationException("Invalid parameter")
                     Case Else
-                        Throw New System.ApplicationException("Unknown return code " & mctrc)
+                        Throw New System.ApplicationException("Unknown return code " & returnCode)
                 End Select
             Catch ex As Exception
                 BackgroundWorkerSpinner.CancelAsync()
@@ -320,32 +320,31 @@ Partial Public Class Form5
     Private Sub SCCMADVUSER()
         If userdomainComboBox.Text <> "" Then
 
-            Dim userdnsdomain As String = ""
+            Dim userSid As String = ""
             If InStr(userdomainComboBox.Text, "\") <> 0 Then
                 ' Only the part after the first backslash is used. For "CORP\jdoe" that is "jdoe".
                 GlobalVariables.LoggedOnUserNameOnly = userdomainComboBox.Text.Split("\"c)(1)
-                Dim GlobalVariablesusername2 As String = GetSIDUsingADSearch(GlobalVariables.LoggedOnUserNameOnly)
-                userdnsdomain = GlobalVariablesusername2
+                userSid = GetSIDUsingADSearch(GlobalVariables.LoggedOnUserNameOnly)
             End If
 
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             ' The policy namespace name uses underscores where the looked-up value has hyphens.
             ' For example, "1-2-3" becomes "1_2_3".
-            userdnsdomain = Replace(userdnsdomain, "-", "_")
+            userSid = Replace(userSid, "-", "_")
 
             Try
-                Dim AppC As String = Nothing
-                Dim APPName As String = Nothing
-                Dim uniqueAPPID As String = Nothing
-                Dim APPPackageID As String = Nothing
+                Dim CommandLine As String = Nothing
+                Dim AdvertID As String = Nothing
+                Dim PackageID As String = Nothing
+                Dim PackageName As String = Nothing
                 Dim ProgramName As String = Nothing
-                Dim PackageSize As String = Nothing
+                Dim SourceVersion As String = Nothing
 
                 Dim getInventory As New ConnectionOptions
                 Dim FileScope As ManagementScope
                 Dim FileScopeDirectory As String
-                FileScopeDirectory = "\\" & GlobalVariables.txtpcname + "\root\ccm\policy\" & userdnsdomain
+                FileScopeDirectory = "\\" & GlobalVariables.txtpcname + "\root\ccm\policy\" & userSid
                 getInventory.Username = GlobalVariables.username
                 getInventory.Password = GlobalVariables.password
                 getInventory.Timeout = TimeSpan.FromSeconds(30)
@@ -368,13 +367,13 @@ Partial Public Class Form5
                 Dim searchs As New ManagementObjectSearcher(FileScope, querys, ObjOptions)
                 Dim d As Management.ManagementObject
                 For Each d In searchs.Get
-                    APPName = d("ADV_AdvertisementID")
-                    uniqueAPPID = d("PKG_PackageID")
-                    APPPackageID = d("PKG_Name")
-                    PackageSize = d("PKG_SourceVersion")
+                    AdvertID = d("ADV_AdvertisementID")
+                    PackageID = d("PKG_PackageID")
+                    PackageName = d("PKG_Name")
+                    SourceVersion = d("PKG_SourceVersion")
                     ProgramName = d("PRG_ProgramName")
-                    AppC = d("PRG_CommandLine")
-                    Dim AppICON As String = d("PKG_ContentSize")
+                    CommandLine = d("PRG_CommandLine")
+                    Dim ContentSize As String = d("PKG_ContentSize")
                     ' A program name of "*" marks a task sequence. Its row is tinted orange.
                     If ProgramName = "*" Then
                         ' Rows take their style from RowTemplate when added, so the colour must be
@@ -386,7 +385,7 @@ Partial Public Class Form5
 
                     ' Value order must match the grid's column order: advertisement ID, package
                     ' ID, package name, content size, source version, program name, user name.
-                    DataGridView25.Rows.Add(APPName, uniqueAPPID, APPPackageID, AppICON, PackageSize, ProgramName, GlobalVariables.LoggedOnUserNameOnly)
+                    DataGridView25.Rows.Add(AdvertID, PackageID, PackageName, ContentSize, SourceVersion, ProgramName, GlobalVariables.LoggedOnUserNameOnly)
                     ' Reset after each add so only task-sequence rows stay orange.
                     DataGridView25.RowTemplate.DefaultCellStyle = New DataGridViewCellStyle With {.ForeColor = Color.Black}
                     Try
