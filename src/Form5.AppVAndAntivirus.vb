@@ -149,7 +149,6 @@ Partial Public Class Form5
 
     'List all software packages in RDt folder
     Private Sub torvevellistpackages_Click(sender As System.Object, e As System.EventArgs) Handles torvevellistpackages.Click
-        Dim RegCheck As Object = False
         Dim TorvevelSDCache As String
         TorvevelSDCache = ""
         ' An empty path does nothing.
@@ -421,7 +420,7 @@ Partial Public Class Form5
                     ' A product without a displayName makes ToString throw. That exception lands
                     ' in the outer Catch and is reported as a connection failure.
                     AvName = instance("displayName").ToString()
-                    AvHex = Hex(instance("ProductState")).ToString
+                    AvHex = Hex(instance("ProductState"))
                     ' Hex drops leading zeros, so these fixed Mid positions only line up when the
                     ' state has the expected width. For example, &H61000 gives "61000": "10" at
                     ' position 2 means enabled and "00" at position 4 means up-to-date. If neither

@@ -402,8 +402,7 @@ Partial Public Class Form5
     End Function
 
     Private Sub BackgroundWorker3_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker3.DoWork
-        Dim myBackgroundWorkerSpinner As New System.ComponentModel.BackgroundWorker
-        BackgroundProcessLogicMethodCopying(myBackgroundWorkerSpinner)
+        BackgroundProcessLogicMethodCopying(New System.ComponentModel.BackgroundWorker)
     End Sub
 
     Public Function BackgroundProcessLogicMethodCopying(ByVal bw As System.ComponentModel.BackgroundWorker) As Int16
@@ -412,8 +411,7 @@ Partial Public Class Form5
     End Function
 
     Private Sub BackgroundWorkerSpinner_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerSpinner.DoWork
-        Dim myBackgroundWorkerSpinner As New System.ComponentModel.BackgroundWorker
-        BackgroundProcessSpinner(myBackgroundWorkerSpinner)
+        BackgroundProcessSpinner(New System.ComponentModel.BackgroundWorker)
     End Sub
     Public Function BackgroundProcessSpinner(ByVal bw As System.ComponentModel.BackgroundWorker) As Int16
         ' The bound only stops the loop in practice through CancellationPending. One step every
@@ -439,8 +437,7 @@ Partial Public Class Form5
     End Function
 
     Private Sub BackgroundWorker6_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker6.DoWork
-        Dim myBackgroundWorkerSpinner As New System.ComponentModel.BackgroundWorker
-        BackgroundProcessLogicMethodInstallingAny(myBackgroundWorkerSpinner)
+        BackgroundProcessLogicMethodInstallingAny(New System.ComponentModel.BackgroundWorker)
     End Sub
 
     Public Function BackgroundProcessLogicMethodInstallingAny(ByVal bw As System.ComponentModel.BackgroundWorker) As Int16

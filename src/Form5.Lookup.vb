@@ -31,7 +31,6 @@ Partial Public Class Form5
             ' MachineName is cleared before anything else, so the detail, event log and remote
             ' desktop actions stay disabled until this lookup reads a host name again.
             MachineName = ""
-            Dim TerminateProcessValues As String = Nothing
             Dim PendingReboot As String = Nothing
 
             Reboot.Text = Nothing
@@ -197,10 +196,9 @@ Partial Public Class Form5
             End Try
 
 
-            Dim empty As String = String.Empty
 
 
-            If IP <> empty Then
+            If IP <> "" Then
 
                 AliveButton.BackColor = Color.Orange
                 Alive.ForeColor = Color.Orange
@@ -433,7 +431,7 @@ Partial Public Class Form5
                             For Each userName2 As ManagementObject In search2.Get()
 
                                 Dim oReturn(1) As String
-                                userName2.InvokeMethod("GetOwner", CType(oReturn, Object()))
+                                userName2.InvokeMethod("GetOwner", oReturn)
 
                                 info = oReturn(1) & "\" & oReturn(0)
                                 info = info.ToString.ToLower
@@ -501,7 +499,7 @@ Partial Public Class Form5
             End If
 
             ' Reached when DNS failed or returned no IPv4 address.
-            If IP = empty Then
+            If IP = "" Then
 
                 BackgroundWorkerSpinner.CancelAsync()
                 MetroProgressBar.Hide()

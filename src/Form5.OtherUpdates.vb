@@ -158,12 +158,10 @@ Partial Public Class Form5
             PCNAME.Focus()
             Dim wsh
             wsh = CreateObject("Wscript.Shell")
-            Dim dir As String
-            dir = System.IO.Directory.GetCurrentDirectory()
             Try
                 ' Window style 1 shows the console normally. False means the call returns at once
                 ' without waiting for the console to close, so the IPC$ connection is kept for it.
-                Dim runResult As String = wsh.run("c:\windows\system32\Compmgmt.msc /Computer:" & txtpcname, 1, False)
+                wsh.run("c:\windows\system32\Compmgmt.msc /Computer:" & txtpcname, 1, False)
             Catch ex As Exception
             End Try
         End If
@@ -184,7 +182,6 @@ Partial Public Class Form5
                 Dim info As ManagementObject
                 Dim connection As New ConnectionOptions
                 Dim strPCName As String
-                Dim mcmem As Management.ManagementClass
                 strPCName = "\\" & txtpcname & "\root\cimv2"
                 connection.Username = username
                 connection.Password = password
@@ -201,7 +198,6 @@ Partial Public Class Form5
                 query = New SelectQuery(strQuery)
                 search = New ManagementObjectSearcher(scope, query)
                 For Each info In search.Get
-                    Dim str(0 To 1) As String
                     Userlist.Items.Add(info.GetPropertyValue("Name"))
                 Next
             Catch err As Exception
@@ -225,7 +221,6 @@ Partial Public Class Form5
             Dim info As ManagementObject
             Dim connection As New ConnectionOptions
             Dim strPCName As String
-            Dim mcmem As Management.ManagementClass
             strPCName = "\\" & txtpcname & "\root\cimv2"
             connection.Username = username
             connection.Password = password
@@ -237,7 +232,6 @@ Partial Public Class Form5
             query = New SelectQuery(strQuery)
             search = New ManagementObjectSearcher(scope, query)
             For Each info In search.Get
-                Dim str(0 To 1) As String
                 Userlist.Items.Add(info.GetPropertyValue("Name"))
             Next
         Catch err As Exception
@@ -253,7 +247,6 @@ Partial Public Class Form5
             ' Every exit of this handler calls CancelAsync and hides the bar. Any new exit path
             ' needs the same pair.
             BackgroundWorkerSpinner.RunWorkerAsync()
-            Dim strPCName As String = txtpcname
             ' S-1-5-18 is the LocalSystem SID, so this key holds Windows Installer products
             ' installed per machine. Each product subkey has a Patches subkey and an
             ' InstallProperties subkey, and the loops below rely on both.
@@ -276,7 +269,6 @@ Partial Public Class Form5
             DataGridView10.Rows.Clear()
             Dim connection As New ConnectionOptions
             Dim strPCName1 As String
-            Dim mcmem As Management.ManagementClass
             ' Registry access goes through StdRegProv, which lives in root\DEFAULT rather than
             ' root\cimv2.
             strPCName1 = "\\" & txtpcname & "\root\DEFAULT"

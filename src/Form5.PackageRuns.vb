@@ -29,7 +29,6 @@ Partial Public Class Form5
         ' progress bar.
         On Error Resume Next
         uptime1.Text = " "
-        Dim UTime As String = Nothing
         Dim objWMIService As ManagementScope = Nothing
         Dim strComputer As String
         Dim objReport As ManagementObject
@@ -67,9 +66,8 @@ Partial Public Class Form5
 
             ' WMI returns the boot time as a CIM datetime string, and the converter turns it into
             ' a local DateTime.
-            Dim BootTime As DateTime = ManagementDateTimeConverter.ToDateTime(objReport.Properties("LastBootUpTime").Value.ToString()) ' Save the boot time value into string.
-            UTime = CStr(BootTime)
-            uptime1.Text = UTime
+            Dim BootTime As DateTime = ManagementDateTimeConverter.ToDateTime(objReport.Properties("LastBootUpTime").Value.ToString())
+            uptime1.Text = CStr(BootTime)
         Next
         BackgroundWorkerSpinner.CancelAsync()
         MetroProgressBar.Hide()
@@ -194,8 +192,6 @@ Partial Public Class Form5
     Private Sub Helpme_Click(sender As Object, e As EventArgs) Handles Helpme.Click
 
             Dim Shell
-            Dim Path
-            Path = System.IO.Directory.GetCurrentDirectory()
             Shell = CreateObject("Wscript.Shell")
             Try
             ' The name is relative, so help.pdf is looked up from the current directory. False

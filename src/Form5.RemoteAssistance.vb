@@ -354,13 +354,12 @@ Partial Public Class Form5
         End If
 
         Dim oShell
-        Dim sCMD As String
         oShell = CreateObject("Wscript.Shell")
 
         Try
             ' Window style 1 opens a normal window, and False returns at once instead of waiting
             ' for the viewer to exit. Any failure to launch is swallowed.
-            sCMD = oShell.run("RemoteAssistanceA.exe" & " " & txtpcname, 1, False)
+            oShell.run("RemoteAssistanceA.exe" & " " & txtpcname, 1, False)
         Catch ex As Exception
         End Try
 
@@ -659,12 +658,10 @@ Partial Public Class Form5
             Try
                 Dim subKeyNames = ok.GetSubKeyNames()
                 For Each subKeyName As String In subKeyNames
-                    Dim txt As String = ""
                     ' A registry key name cannot contain a backslash, so directory paths are
                     ' stored with "*" in its place. For example, the key C:*Apps*Tool is listed as
                     ' C:\Apps\Tool.
-                    txt = subKeyName.Replace("*", "\")
-                    TorvevelSDDirectory.Items.Add(txt)
+                    TorvevelSDDirectory.Items.Add(subKeyName.Replace("*", "\"))
                 Next
             Catch ex As Exception
             End Try

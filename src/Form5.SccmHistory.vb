@@ -376,7 +376,6 @@ Partial Public Class Form5
                 Dim objSearcher As New ManagementObjectSearcher(msc, objQuery)
                 Dim objItems As ManagementObject
                 For Each objItems In objSearcher.Get
-                    Dim s(1) As String
                     groupview1.Items.Add(objItems.GetPropertyValue("Name"))
                 Next
 
@@ -464,7 +463,7 @@ Partial Public Class Form5
             wsh = CreateObject("Wscript.Shell")
             cmd = "remcom.exe \\" & GlobalVariables.txtpcname & " /user:" & GlobalVariables.domain & "\" & GlobalVariables.username & " /pwd:" & GlobalVariables.password & " " & Chr(34) & "cscript c:\Progra~1\RDT\RDT\LocalUserCreate.vbs" & Chr(34)
             Try
-                Dim resultx As String = wsh.run(cmd, 0, True)
+                wsh.run(cmd, 0, True)
                 Refreshuserslist()
             Catch ex As System.Exception
                 MsgBox(GlobalVariables.txtpcname & ": Can't run the script. " & ex.Message)

@@ -33,12 +33,10 @@ Partial Public Class Form5
             Dim myScope As ManagementScope = New ManagementScope(managementpath, connOptions)
             Dim options As Object = New EnumerationOptions()
             options.Timeout = New System.TimeSpan(0, 0, 60)
-            Dim samq As String = "Select * from Win32_QuickFixEngineering"
-            Dim query As New SelectQuery(samq)
+            Dim query As New SelectQuery("Select * from Win32_QuickFixEngineering")
             Dim searcher As New ManagementObjectSearcher(myScope, query, options)
 
             For Each updates As ManagementObject In searcher.Get()
-                Dim row(1) As String
                 Dim hotFixId As String = updates.GetPropertyValue("HotFixID").ToString
                 Dim installedOn As String = updates.GetPropertyValue("InstalledOn")
                 ' InstalledOn is split on "/" and read as month/day/year, so a value like M/D/YYYY
@@ -193,8 +191,7 @@ Partial Public Class Form5
     End Sub
 
     Private Sub greenlnkSD_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TorvevelSD.SelectedIndexChanged
-        Dim lnksd As String = TorvevelSD.SelectedItem.ToString
-        TorvevelSDBOX.Text = (lnksd)
+        TorvevelSDBOX.Text = TorvevelSD.SelectedItem.ToString
     End Sub
 
 End Class

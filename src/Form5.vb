@@ -406,16 +406,13 @@ Partial Public Class Form5
 
     Private Sub Form5_HelpButtonClicked(sender As Object, e As CancelEventArgs) Handles Me.HelpButtonClicked
         Dim Shell As Object
-        Dim sOut As String
         Shell = CreateObject("Wscript.Shell")
-
-        Dim current As String = System.IO.Directory.GetCurrentDirectory()
 
         Try
 
             ' Window style 1 with no wait returns immediately. The relative name resolves against
             ' the current directory, and any failure to open it is ignored.
-            sOut = Shell.run("help.pdf", 1, False)
+            Shell.run("help.pdf", 1, False)
 
         Catch e1 As Exception
 
