@@ -190,7 +190,7 @@ Partial Public Class Form5
                 Exit Sub
             End If
 
-            Dim enumOptions As Object
+            Dim enumOptions As System.Management.EnumerationOptions
 
             enumOptions = New System.Management.EnumerationOptions
             'TIMEOUT
@@ -541,7 +541,7 @@ Partial Public Class Form5
         MetroProgressBar.Show()
         BackgroundWorkerSpinner.RunWorkerAsync()
         Try
-            Dim enumOptions As Object = New System.Management.EnumerationOptions
+            Dim enumOptions As New System.Management.EnumerationOptions
             'TIMEOUT
             enumOptions.Timeout = New System.TimeSpan(0, 0, 10)
             Dim query As New SelectQuery("SELECT * FROM CCM_TaskSequence")
@@ -609,7 +609,7 @@ Partial Public Class Form5
                 End Try
             End If
             Try
-                Dim enumOptions As Object = New System.Management.EnumerationOptions
+                Dim enumOptions As New System.Management.EnumerationOptions
                 'TIMEOUT
                 enumOptions.Timeout = New System.TimeSpan(0, 0, 10)
                 Dim query As New SelectQuery("SELECT * FROM CacheConfig")

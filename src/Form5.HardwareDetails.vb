@@ -238,7 +238,7 @@ Partial Public Class Form5
         Else
             scope.Connect()
         End If
-        Dim enOptions As Object = New EnumerationOptions()
+        Dim enOptions As New EnumerationOptions()
         ' This timeout applies to the enumeration. It is separate from the 30-second connection
         ' timeout.
         enOptions.Timeout = New TimeSpan(0, 0, 10)
@@ -300,7 +300,7 @@ Partial Public Class Form5
         Else
             scope.Connect()
         End If
-        Dim enOptions As Object = New EnumerationOptions()
+        Dim enOptions As New EnumerationOptions()
         enOptions.Timeout = New TimeSpan(0, 0, 10)
 
         Dim objWMIservice As ManagementObjectSearcher

@@ -55,7 +55,7 @@ Partial Public Class Form5
             Options.Authentication = AuthenticationLevel.PacketPrivacy
             Dim mgmtScope As ManagementScope = New ManagementScope(NetworkPath, Options)
 
-            Dim enumOptions As Object = New EnumerationOptions()
+            Dim enumOptions As New EnumerationOptions()
             ' Each query may enumerate for at most 10 seconds; connecting may take up to 30.
             enumOptions.Timeout = New TimeSpan(0, 0, 10)
 
@@ -175,7 +175,7 @@ Partial Public Class Form5
         ' Service State
         Try
 
-            Dim enumOptions As Object = New EnumerationOptions()
+            Dim enumOptions As New EnumerationOptions()
             enumOptions.Timeout = New TimeSpan(0, 0, 10)
 
             ' The filter matches the service key name, not the display name. With no match, the
@@ -195,7 +195,7 @@ Partial Public Class Form5
 
         Try
 
-            Dim enumOptions As Object = New EnumerationOptions()
+            Dim enumOptions As New EnumerationOptions()
             enumOptions.Timeout = New TimeSpan(0, 0, 10)
 
             Dim objectQuery As New SelectQuery("SELECT * FROM Win32_Service Where Name='PXELiteServer'")

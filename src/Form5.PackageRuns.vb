@@ -50,9 +50,8 @@ Partial Public Class Form5
         End If
 
 
-        ' options is typed Object, so Timeout is set late bound. This 10 second limit applies to
-        ' the query, while the connection has its own 30 seconds.
-        Dim options As Object = New EnumerationOptions
+        ' This 10 second limit applies to the query, while the connection has its own 30 seconds.
+        Dim options As New EnumerationOptions
         options.Timeout = New TimeSpan(0, 0, 10)
 
         ' Primary='true' keeps the result to the primary OS instance; if several rows come back,

@@ -84,7 +84,7 @@ Partial Public Class Form5
         Try
             ' Limits how long the CacheConfig enumeration may take before it fails into the Catch
             ' below.
-            Dim objEnumerationOptions As Object = New EnumerationOptions()
+            Dim objEnumerationOptions As New EnumerationOptions()
             objEnumerationOptions.Timeout = New TimeSpan(0, 0, 10)
             Dim query As New SelectQuery("SELECT * FROM CacheConfig")
             Dim searcher As New ManagementObjectSearcher(Scope, query, objEnumerationOptions)

@@ -31,7 +31,7 @@ Partial Public Class Form5
             connOptions.Authentication = AuthenticationLevel.PacketPrivacy
 
             Dim myScope As ManagementScope = New ManagementScope(managementpath, connOptions)
-            Dim options As Object = New EnumerationOptions()
+            Dim options As New EnumerationOptions()
             options.Timeout = New System.TimeSpan(0, 0, 60)
             Dim query As New SelectQuery("Select * from Win32_QuickFixEngineering")
             Dim searcher As New ManagementObjectSearcher(myScope, query, options)

@@ -291,9 +291,9 @@ Partial Public Class Form5
             MetroProgressBar.Show()
             BackgroundWorkerSpinner.RunWorkerAsync()
             Try
-                ' Declared as Object, so Timeout is set by late binding. The 10-second limit
-                ' covers each enumeration step, separate from the 30-second connect timeout.
-                Dim enumOptions As Object = New EnumerationOptions()
+                ' The 10-second limit covers each enumeration step, separate from the 30-second
+                ' connect timeout.
+                Dim enumOptions As New EnumerationOptions()
                 enumOptions.Timeout = New TimeSpan(0, 0, 10)
                 Dim query = New SelectQuery("SELECT * FROM CCM_ExecutionRequestEx")
                 Dim searcher = New ManagementObjectSearcher(objWMIService2, query, enumOptions)
@@ -344,7 +344,7 @@ Partial Public Class Form5
             Dim objWMIService2 As New ManagementScope(WMIPATH, options)
             Try
                 objWMIService2.Connect()
-                Dim enumOptions As Object = New EnumerationOptions()
+                Dim enumOptions As New EnumerationOptions()
                 enumOptions.Timeout = New TimeSpan(0, 0, 10)
                 ' The formatted-data class returns one instance per process plus the aggregate
                 ' instances filtered below.

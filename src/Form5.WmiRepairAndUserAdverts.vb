@@ -358,9 +358,8 @@ Partial Public Class Form5
                     FileScope.Connect()
                 End If
 
-                ' Declared as Object, so Timeout is set late-bound. Each enumeration step waits at
-                ' most 10 s.
-                Dim ObjOptions As Object = New EnumerationOptions
+                ' Each enumeration step waits at most 10 s.
+                Dim ObjOptions As New EnumerationOptions
                 ObjOptions.Timeout = New TimeSpan(0, 0, 10)
 
                 Dim querys As New Management.SelectQuery("SELECT * FROM CCM_SoftwareDistribution")

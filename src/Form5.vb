@@ -85,7 +85,7 @@ Partial Public Class Form5
                 scope.Connect()
             End If
 
-            Dim enumOpts As Object = New EnumerationOptions
+            Dim enumOpts As New EnumerationOptions
             ' Each enumeration gives up after 10 seconds. The 30-second timeout above covers the
             ' connection only.
             enumOpts.Timeout = New TimeSpan(0, 0, 10)
