@@ -276,7 +276,7 @@ Partial Public Class Form5
     Private Sub ExportDataGridViewDetails_Click(sender As Object, e As EventArgs) Handles ExportDataGridViewDetails.Click
 
 
-        ' All four exports write the same fixed file, so each one overwrites the previous export.
+        ' Every export writes the same fixed file, so each one overwrites the previous export.
         Try
             Using writer As New System.IO.StreamWriter("c:\windows\temp\export.csv")
                 ' The file starts with the machine name, the PC name and a blank line before the data.

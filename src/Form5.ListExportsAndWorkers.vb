@@ -359,8 +359,8 @@ Partial Public Class Form5
     Private Shared deDomainRoot As DirectoryEntry
     Private Shared strDomainPath As String
     ''' <summary>
-    ''' These Shared fields are replaced on every call; a False return leaves the previous values in
-    ''' place, but the caller then skips the search anyway.
+    ''' These Shared fields are replaced on every call; after a False return they may hold part of
+    ''' the failed attempt, but the caller then skips the search anyway.
     ''' </summary>
     Private Shared Function ConnectToAD() As Boolean
         Try
@@ -414,7 +414,7 @@ Partial Public Class Form5
         BackgroundProcessSpinner(New System.ComponentModel.BackgroundWorker)
     End Sub
     Public Function BackgroundProcessSpinner(ByVal bw As System.ComponentModel.BackgroundWorker) As Int16
-        ' The bound only stops the loop in practice through CancellationPending. One step every
+        ' In practice only CancellationPending stops the loop, never its bound. One step every
         ' 500 ms and a reset at 100 means the bar cycles about every 50 seconds.
         For i As Int64 = 1 To 999999999999999999
             ' Only CancelAsync from the job that started the spinner ends this loop, and it sets

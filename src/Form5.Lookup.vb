@@ -489,7 +489,7 @@ Partial Public Class Form5
 
                 Catch exp As Exception
                     ' Only the WMI setup reaches here; the progress bar is reset but the state
-                    ' colours stay orange.
+                    ' colours of Alive and AliveButton stay orange.
                     ProgressBar2.Value = 0
                 End Try
 

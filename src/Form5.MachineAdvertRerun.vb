@@ -160,8 +160,8 @@ Partial Public Class Form5
                 ''*******************************************************************''
 
                 MetroProgressBar.Show()
-                ' The steps below still run synchronously in this handler. CancelAsync at the end
-                ' is the only stop signal sent to the worker.
+                ' The steps below still run synchronously in this handler. CancelAsync at the end,
+                ' or at a failed connect, stops the worker.
                 BackgroundWorkerSpinner.RunWorkerAsync()
 
                 '''Get ScheduleID                

@@ -285,7 +285,7 @@ Partial Public Class Form5
             ' files and subfolders, so the copy can write there.
             Dim di As New DirectoryInfo(sFileLocal)
             Dim ds As New System.Security.AccessControl.DirectorySecurity
-            ' Windows file security: the stand-in PC's folders off Windows have none.
+            ' File security is set only on Windows; elsewhere the folder has none.
             If Environment.OSVersion.Platform = PlatformID.Win32NT Then
                 ds = di.GetAccessControl()
                 ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule _
@@ -390,7 +390,7 @@ Partial Public Class Form5
             Dim DirectoryAndUser As String = domain + "\" + username
             Dim di As New DirectoryInfo(sFileLocal)
             Dim ds As New System.Security.AccessControl.DirectorySecurity
-            ' Windows file security: the stand-in PC's folders off Windows have none.
+            ' File security is set only on Windows; elsewhere the folder has none.
             If Environment.OSVersion.Platform = PlatformID.Win32NT Then
                 ds = di.GetAccessControl()
                 ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule _
@@ -498,7 +498,7 @@ Partial Public Class Form5
 
         Dim ExitCode As String
         Dim TorvevelSDBOXx As String
-        ' Set global strings to key controls:
+        ' Keep the package name for the message below:
         TorvevelSDBOXx = TorvevelSDBOX.Text
 
         ' Leave if no PC:

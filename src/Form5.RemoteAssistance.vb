@@ -90,7 +90,6 @@ Partial Public Class Form5
                 processToRun = New ManagementClass("\\" + txtpcname + "\root\cimv2:Win32_Process")
                 processToRun.Scope = scope
 
-                ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
                 inParams.SetPropertyValue("CommandLine", command)
@@ -177,7 +176,6 @@ Partial Public Class Form5
                 processToRun = New ManagementClass("\\" + txtpcname + "\root\cimv2:Win32_Process")
                 processToRun.Scope = scope
 
-                ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
                 inParams.SetPropertyValue("CommandLine", command)
@@ -267,7 +265,6 @@ Partial Public Class Form5
                 processToRun = New ManagementClass("\\" + txtpcname + "\root\cimv2:Win32_Process")
                 processToRun.Scope = scope
 
-                ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
                 inParams.SetPropertyValue("CommandLine", command)
@@ -424,7 +421,6 @@ Partial Public Class Form5
                 processToRun = New ManagementClass("\\" + txtpcname + "\root\cimv2:Win32_Process")
                 processToRun.Scope = scope
 
-                ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
                 inParams.SetPropertyValue("CommandLine", command)
@@ -514,7 +510,6 @@ Partial Public Class Form5
                 processToRun = New ManagementClass("\\" + txtpcname + "\root\cimv2:Win32_Process")
                 processToRun.Scope = scope
 
-                ' There are no ins parameters but an out parameter
                 inParams = processToRun.GetMethodParameters("Create")
 
                 inParams.SetPropertyValue("CommandLine", command)
@@ -565,7 +560,8 @@ Partial Public Class Form5
 
     ''' <summary>
     ''' Stores one support reference under HKCU\Software\RDT\HELPDESK\&lt;number&gt;, with the
-    ''' values EMAdetails and PCnumber. PopulateComboboxList reads the same layout back.
+    ''' values EMAdetails and PCnumber. PopulateComboboxList lists the numbers, and
+    ''' RetrieveEMAnumber_Click reads the values back.
     ''' </summary>
     Private Sub SaveEMAnumber_Click(sender As Object, e As EventArgs) Handles SaveEMAnumber.Click
         Dim rkApp As Microsoft.Win32.RegistryKey
@@ -749,7 +745,6 @@ Partial Public Class Form5
             processToRun = New ManagementClass("\\" + txtpcname + "\root\cimv2:Win32_Process")
             processToRun.Scope = scope
 
-            ' There are no ins parameters but an out parameter
             inParams = processToRun.GetMethodParameters("Create")
 
             inParams.SetPropertyValue("CommandLine", command)

@@ -141,7 +141,7 @@ Partial Public Class Form5
                     BackgroundWorkerSpinner.RunWorkerAsync()
                     ' This stays empty until an explorer.exe owner is found. With no signed-in
                     ' user, no schedule is searched.
-                    Dim objOwner As String = "" ' The SID of the user that owns the above process
+                    Dim objOwner As String = "" ' The SID of the user that owns the process below
                     Dim myReturnValue As String = Nothing
                     Try
                         Dim options As New ConnectionOptions()

@@ -149,7 +149,7 @@ Partial Public Class Form5
                                 ' Each subkey under Network is a drive letter, and its RemotePath
                                 ' value is the share it maps to.
                                 Dim subkey7 As String = GlobalVariables.SIDKEY + "\Network\" & Subkey1 & "\"
-                                'get drive letter
+                                'get remote path
                                 Try
                                     objInputParameters = objRegistry.GetMethodParameters("GetStringValue")
                                     objInputParameters.SetPropertyValue("hDefKey", CLng("&H" + Hex(regHive)))

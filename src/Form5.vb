@@ -23,8 +23,8 @@ Partial Public Class Form5
     End Sub
 
     ''' <summary>
-    ''' Fills DataGridViewDetails with label/value rows for the machine named by txtpcname. Nothing
-    ''' happens while PCnameFordetails is empty.
+    ''' Fills DataGridViewDetails with label/value rows for the machine named by txtpcname. While
+    ''' PCnameFordetails is empty, it only maps the PC and clears the grid.
     ''' </summary>
     Public Sub GETSTRVALUES(ByVal txtusername As String, ByVal txtpassword As String, ByVal txtdomain As String, ByVal txtpcname As String)
 
