@@ -27,20 +27,20 @@ Partial Public Class Form5
         ' adding a Return, since RunWorkerAsync throws while the worker is still busy.
         BackgroundWorkerSpinner.RunWorkerAsync()
         Try
-            Dim getInventory As New ConnectionOptions
+            Dim connection As New ConnectionOptions
             Dim FileScope As ManagementScope
             Dim FileScopeDirectory As String
             ' For example, "PC01" gives "\\PC01\root\cimv2".
             FileScopeDirectory = "\\" & txtpcname + "\root\cimv2"
-            getInventory.Username = GlobalVariables.username
-            getInventory.Password = GlobalVariables.password
-            getInventory.Timeout = TimeSpan.FromSeconds(30)
-            getInventory.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
+            connection.Username = GlobalVariables.username
+            connection.Password = GlobalVariables.password
+            connection.Timeout = TimeSpan.FromSeconds(30)
+            connection.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
             ' PacketPrivacy encrypts the WMI traffic, and the 30 s timeout bounds each remote
             ' call.
-            getInventory.Authentication = AuthenticationLevel.PacketPrivacy
+            connection.Authentication = AuthenticationLevel.PacketPrivacy
 
-            FileScope = New ManagementScope(FileScopeDirectory, getInventory)
+            FileScope = New ManagementScope(FileScopeDirectory, connection)
             ' A newly built scope is never connected yet, so Connect always runs here.
             If Not FileScope.IsConnected Then
                 Try
@@ -74,17 +74,17 @@ Partial Public Class Form5
         ' The pause gives the service time to stop before the next step.
         Threading.Thread.Sleep(3000)
         Try
-            Dim getInventory As New ConnectionOptions
+            Dim connection As New ConnectionOptions
             Dim FileScope As ManagementScope
             Dim FileScopeDirectory As String
             FileScopeDirectory = "\\" & txtpcname + "\root\cimv2"
-            getInventory.Username = GlobalVariables.username
-            getInventory.Password = GlobalVariables.password
-            getInventory.Timeout = TimeSpan.FromSeconds(30)
-            getInventory.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
-            getInventory.Authentication = AuthenticationLevel.PacketPrivacy
+            connection.Username = GlobalVariables.username
+            connection.Password = GlobalVariables.password
+            connection.Timeout = TimeSpan.FromSeconds(30)
+            connection.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
+            connection.Authentication = AuthenticationLevel.PacketPrivacy
 
-            FileScope = New ManagementScope(FileScopeDirectory, getInventory)
+            FileScope = New ManagementScope(FileScopeDirectory, connection)
             If Not FileScope.IsConnected Then
                 Try
                     FileScope.Connect()
@@ -123,17 +123,17 @@ Partial Public Class Form5
             ' prompt, since nobody can answer it in a remote process.
             Dim cmdstring = "CMD /C RD /S /Q %windir%\system32\wbem\Repository"
             Try
-                Dim getInventory As New ConnectionOptions
+                Dim connection As New ConnectionOptions
                 Dim FileScope As ManagementScope
                 Dim FileScopeDirectory As String
                 FileScopeDirectory = "\\" & txtpcname + "\root\cimv2:Win32_Process"
-                getInventory.Username = GlobalVariables.username
-                getInventory.Password = GlobalVariables.password
-                getInventory.Timeout = TimeSpan.FromSeconds(30)
-                getInventory.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
-                getInventory.Authentication = AuthenticationLevel.PacketPrivacy
+                connection.Username = GlobalVariables.username
+                connection.Password = GlobalVariables.password
+                connection.Timeout = TimeSpan.FromSeconds(30)
+                connection.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
+                connection.Authentication = AuthenticationLevel.PacketPrivacy
 
-                FileScope = New ManagementScope(FileScopeDirectory, getInventory)
+                FileScope = New ManagementScope(FileScopeDirectory, connection)
                 If Not FileScope.IsConnected Then
                     Try
                         FileScope.Connect()
@@ -201,17 +201,17 @@ Partial Public Class Form5
         End Try
 
         Try
-            Dim getInventory As New ConnectionOptions
+            Dim connection As New ConnectionOptions
             Dim FileScope As ManagementScope
             Dim FileScopeDirectory As String
             FileScopeDirectory = "\\" & txtpcname + "\root\cimv2"
-            getInventory.Username = GlobalVariables.username
-            getInventory.Password = GlobalVariables.password
-            getInventory.Timeout = TimeSpan.FromSeconds(30)
-            getInventory.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
-            getInventory.Authentication = AuthenticationLevel.PacketPrivacy
+            connection.Username = GlobalVariables.username
+            connection.Password = GlobalVariables.password
+            connection.Timeout = TimeSpan.FromSeconds(30)
+            connection.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
+            connection.Authentication = AuthenticationLevel.PacketPrivacy
 
-            FileScope = New ManagementScope(FileScopeDirectory, getInventory)
+            FileScope = New ManagementScope(FileScopeDirectory, connection)
             If Not FileScope.IsConnected Then
                 Try
                     FileScope.Connect()
@@ -251,17 +251,17 @@ Partial Public Class Form5
         End Try
 
         Try
-            Dim getInventory As New ConnectionOptions
+            Dim connection As New ConnectionOptions
             Dim FileScope As ManagementScope
             Dim FileScopeDirectory As String
             FileScopeDirectory = "\\" & txtpcname + "\root\cimv2"
-            getInventory.Username = GlobalVariables.username
-            getInventory.Password = GlobalVariables.password
-            getInventory.Timeout = TimeSpan.FromSeconds(30)
-            getInventory.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
-            getInventory.Authentication = AuthenticationLevel.PacketPrivacy
+            connection.Username = GlobalVariables.username
+            connection.Password = GlobalVariables.password
+            connection.Timeout = TimeSpan.FromSeconds(30)
+            connection.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
+            connection.Authentication = AuthenticationLevel.PacketPrivacy
 
-            FileScope = New ManagementScope(FileScopeDirectory, getInventory)
+            FileScope = New ManagementScope(FileScopeDirectory, connection)
             If Not FileScope.IsConnected Then
                 Try
                     FileScope.Connect()
@@ -341,17 +341,17 @@ Partial Public Class Form5
                 Dim ProgramName As String = Nothing
                 Dim SourceVersion As String = Nothing
 
-                Dim getInventory As New ConnectionOptions
+                Dim connection As New ConnectionOptions
                 Dim FileScope As ManagementScope
                 Dim FileScopeDirectory As String
                 FileScopeDirectory = "\\" & GlobalVariables.txtpcname + "\root\ccm\policy\" & userSid
-                getInventory.Username = GlobalVariables.username
-                getInventory.Password = GlobalVariables.password
-                getInventory.Timeout = TimeSpan.FromSeconds(30)
-                getInventory.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
-                getInventory.Authentication = AuthenticationLevel.PacketPrivacy
+                connection.Username = GlobalVariables.username
+                connection.Password = GlobalVariables.password
+                connection.Timeout = TimeSpan.FromSeconds(30)
+                connection.Authority = "NTLMDOMAIN:" & GlobalVariables.domain
+                connection.Authentication = AuthenticationLevel.PacketPrivacy
 
-                FileScope = New ManagementScope(FileScopeDirectory, getInventory)
+                FileScope = New ManagementScope(FileScopeDirectory, connection)
                 If Not FileScope.IsConnected Then
                     ' There is no inner Try here. A failed connect or query falls to the outer
                     ' Catch, which reports it.
