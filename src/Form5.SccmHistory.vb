@@ -58,7 +58,7 @@ Partial Public Class Form5
                 registry = New ManagementClass("stdRegProv")
                 registry.Scope = scope
                 inParams = registry.GetMethodParameters("EnumKey")
-                inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                 inParams.SetPropertyValue("sSubKeyName", sythist)
 
                 For Each main In DirectCast(registry.InvokeMethod("EnumKey", inParams, Nothing).Properties("sNames").Value, String())
@@ -66,14 +66,14 @@ Partial Public Class Form5
                     registry = New ManagementClass("stdRegProv")
                     registry.Scope = scope
                     inParams = registry.GetMethodParameters("EnumKey")
-                    inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                    inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                     inParams.SetPropertyValue("sSubKeyName", sythist & main)
                     filters2 = DirectCast(registry.InvokeMethod("EnumKey", inParams, Nothing).Properties("sNames").Value, String())
 
                     Try
                         For Each sub2 In filters2
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "_ProgramID")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -85,7 +85,7 @@ Partial Public Class Form5
                                 progid = "* (TASK SEQUENCE/TASK SEQUENCE ACTION!)"
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "_RunStartTime")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -95,7 +95,7 @@ Partial Public Class Form5
                                 runstart = Nothing
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "_State")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -104,7 +104,7 @@ Partial Public Class Form5
                                 SOF = ""
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "SuccessOrFailureCode")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -113,7 +113,7 @@ Partial Public Class Form5
                                 codes = ""
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "SuccessOrFailureReason")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -141,7 +141,7 @@ Partial Public Class Form5
                 registry = New ManagementClass("stdRegProv")
                 registry.Scope = scope
                 inParams = registry.GetMethodParameters("EnumKey")
-                inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                 inParams.SetPropertyValue("sSubKeyName", sythist64)
 
                 For Each main In DirectCast(registry.InvokeMethod("EnumKey", inParams, Nothing).Properties("sNames").Value, String())
@@ -149,14 +149,14 @@ Partial Public Class Form5
                     registry = New ManagementClass("stdRegProv")
                     registry.Scope = scope
                     inParams = registry.GetMethodParameters("EnumKey")
-                    inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                    inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                     inParams.SetPropertyValue("sSubKeyName", sythist64 & main)
                     filters2 = DirectCast(registry.InvokeMethod("EnumKey", inParams, Nothing).Properties("sNames").Value, String())
 
                     Try
                         For Each sub2 In filters2
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist64 & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "_ProgramID")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -168,7 +168,7 @@ Partial Public Class Form5
                                 progid = "* (TASK SEQUENCE/TASK SEQUENCE ACTION!)"
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist64 & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "_RunStartTime")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -178,7 +178,7 @@ Partial Public Class Form5
                                 runstart = Nothing
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist64 & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "_State")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -187,7 +187,7 @@ Partial Public Class Form5
                                 SOF = ""
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist64 & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "SuccessOrFailureCode")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -196,7 +196,7 @@ Partial Public Class Form5
                                 codes = ""
                             End If
                             inParams = registry.GetMethodParameters("GetStringValue")
-                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(CInt(hive))))
+                            inParams.SetPropertyValue("hDefKey", CLng("&H" & Hex(hive)))
                             inParams.SetPropertyValue("sSubKeyName", sythist64 & main & "\" & sub2)
                             inParams.SetPropertyValue("sValueName", "SuccessOrFailureReason")
                             inParams = registry.InvokeMethod("GetStringValue", inParams, Nothing)
