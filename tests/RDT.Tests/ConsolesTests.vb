@@ -19,8 +19,8 @@ Public Class ConsolesTests
     <Fact>
     Public Sub ConsolesStartOnThePc()
         Dim form = LookedUp(Pc, "")
-        Dim mapping = {CObj(form.Eventlog), form.RDP, form.CompMgmt, form.TaskSched}
-        For Each job In {(CObj(form.Eventlog), "Eventvwr \\" & Pc), (form.RDP, "mstsc /v:" & Pc), (form.CompMgmt, "Compmgmt.msc /Computer:" & Pc),
+        Dim mapping = {form.Eventlog, form.RDP, form.CompMgmt, form.TaskSched}
+        For Each job In {(form.Eventlog, "Eventvwr \\" & Pc), (form.RDP, "mstsc /v:" & Pc), (form.CompMgmt, "Compmgmt.msc /Computer:" & Pc),
                          (form.TaskSched, "taskschd.msc /s /computer:" & Pc), (form.NSlookup, "cmd.exe /k nslookup.exe " & Pc), (form.NLTEST, "cmd.exe /k nltest /server:PC1 /sc_query:LAB")}
             ClearJournal()
             Assert.Empty(Click(job.Item1))

@@ -1,8 +1,7 @@
-' The SCCM client's actions (JOBS.md §1 F, J44-J47) on a small stand-in PC at 127.0.5.2.
+' The SCCM client's actions on a small stand-in PC at 127.0.5.2.
 Public Class SccmActionsTests
     Private Const Address = "127.0.5.2", Wmic = "Windows\System32\wbem\WMIC.exe"
 
-    ' The command lines of the processes started on the PC, in order.
     <Fact>
     Public Sub EachClientActionTriggersItsScheduleAndSaysSo()
         Dim form = LookedUp(Address, "", Wmic)

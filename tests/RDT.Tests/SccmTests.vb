@@ -1,4 +1,4 @@
-' The SCCM client's lists and settings (JOBS.md §1 F) on a small stand-in PC at 127.0.5.1.
+' The SCCM client's lists and settings on a small stand-in PC at 127.0.5.1.
 Public Class SccmTests
     Private Const Address = "127.0.5.1"
     Private Const Policy = "<namespace name=""root\ccm\policy\machine"">" &
